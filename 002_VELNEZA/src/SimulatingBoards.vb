@@ -240,6 +240,13 @@ Module SimulatingBoards
     End Function
 
     ''' <summary>
+    ''' Appends one line, with the date and time, to the Save All log of Get_FileBug_hunterSaveAll2.
+    ''' </summary>
+    Public Sub AppendToFileBug_hunterSaveAll(ByVal text As String)
+        File.AppendAllText(Get_FileBug_hunterSaveAll2(), Get_DateTime(Now) & text & vbCrLf)
+    End Sub
+
+    ''' <summary>
     ''' The log goes beside the executable. Simulation uses its own file name, so simulated and real
     ''' runs write to separate logs.
     ''' </summary>

@@ -26,6 +26,19 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
         ShowDateTimeRefreshed
     End Enum
 
+    ''' <summary>
+    ''' Values of Status_Suspend_Current: Ctrl+P writes 1 (downTOpause), Ctrl+R writes 4
+    ''' (autoRestarted), and free (0) lets the main loop run.
+    ''' </summary>
+    Public Enum ST_StatusSuspend
+        free = 0
+        downTOpause = 1
+        pausedFreeze = 2
+        upTOkeeRunningOrContinueRunning = 3
+        autoRestarted = 4
+        keepUpImmediateRestart = 5
+    End Enum
+
 #End Region
 
     Private Sub BtnSelectAnotherPort_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSelectAnotherPort.Click

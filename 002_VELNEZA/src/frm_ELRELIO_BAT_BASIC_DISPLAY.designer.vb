@@ -1,11 +1,11 @@
 Partial Class frm_ELRELIO_BAT_BASIC_DISPLAY
     Inherits System.Windows.Forms.Form
 
-    Dim selected_loadCell As Integer = -1
+    Friend selected_loadCell As Integer = -1
     Dim LastDownloadSaved As String = ""
     Dim FolderSelectedByUser As String = ""
     Dim saveFolderName As String = GlobalConsts.DefaultBasicDisplayDataFolder
-    Dim ProductID As String = ""
+    Friend ProductID As String = ""
     Dim saveFolderNameForTest As String = "..\ELRELIO-BAT-BASIC-TEST-DATA\"
     Dim SelectedDataLoggerFileName As String = ""
     Dim GroupCounter As Integer = 0
@@ -23,12 +23,12 @@ Partial Class frm_ELRELIO_BAT_BASIC_DISPLAY
     Dim txtTemp_Arr(64) As TextBox
     Dim btnSave_Arr(64) As Button
     Dim Chckbox_Arr(64) As CheckBox
-    Dim Unit_Arr(64) As String
+    Friend Unit_Arr(64) As String
     Dim Flag_TheSameWgtUnit As Boolean = False
     Dim Resolution_Arr(64) As String
     Dim Resolution_Format_Arr(64) As String
     Dim Flag_TheSameResolution_Format As Boolean = False
-    Dim Versions_Arr(64) As String
+    Friend Versions_Arr(64) As String
     Dim ErrVersion_Arr(64) As Integer
     Dim ErrWeight_Arr(64) As Integer
     Dim ErrTemp_Arr(64) As Integer
@@ -108,7 +108,7 @@ Partial Class frm_ELRELIO_BAT_BASIC_DISPLAY
     Dim sShow_All_CountersFile As String = "Show_All_Counters.txt"
     Dim sLast_All_CountersFile As String = "Last_All_Counters.txt"
     Dim Flag_show_AllWeightsCounter2 As Boolean = False
-    Dim Status_Suspend_Current As Integer = 0
+    Friend Status_Suspend_Current As Integer = 0
     Dim iLoopCounterSaveTestLimit As Long = 100
     Dim Flag_CTRL_O As Boolean = False
     Dim Error_MessageCounter As Integer = 1
@@ -142,7 +142,7 @@ Partial Class frm_ELRELIO_BAT_BASIC_DISPLAY
     Dim Start_ShowPathSavedData As String = CStr(0)
     Dim g_saveFilePath As String = ""
     Dim lblErrMessage_StartLeft As Integer = 10
-    Dim StartOK_counter As Integer = ciStartOK_counter
+    Friend StartOK_counter As Integer = ciStartOK_counter
     Dim Flag_Simulate_LastWgtError As Boolean = False
     Dim Simulate_LastWgtError As String = ""
     Dim Flag_never_show_readingWgt_is_not_theSame As Boolean = False
