@@ -479,6 +479,18 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
                     SerialPort2.PortName = "COM" & portNr
                     SerialPort2.BaudRate = 9600
                     SerialPort2.Open()
+                    ' Mono never raises DataReceived: there a reader thread hands each chunk that
+                    ' arrives to its handler while the port is open.
+                    If Type.GetType("Mono.Runtime") IsNot Nothing Then
+                        Call New Threading.Thread(Sub()
+                                            Try
+                                                While SerialPort2.IsOpen
+                                                    If SerialPort2.BytesToRead > 0 Then SerialPort1_DataReceived(SerialPort2, Nothing) Else Threading.Thread.Sleep(1)
+                                                End While
+                                            Catch
+                                            End Try
+                                        End Sub) With {.IsBackground = True}.Start()
+                    End If
                     BtnInit.Enabled = False
                     BtnWrite.Enabled = True
                     BtnClose.Enabled = True
