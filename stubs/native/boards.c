@@ -105,6 +105,8 @@ static void load_boards(const char *file)
 static void send_reply(const char *text)
 {
     struct timespec gap = { 0, 1042000 };
+    printf("> %s\n", text);
+    fflush(stdout);
     for (; *text; text++) {
         if (write(out_fd, text, 1) != 1)
             return;
@@ -198,6 +200,7 @@ static void handle(const char *line)
     char address[3];
     int i;
 
+    printf("< %s\n", line);
     if (line[0] != ':')
         return;
     if (strcmp(line, ":??") == 0) {

@@ -1,0 +1,74 @@
+''' <summary>
+''' Jobs 2 to 6 through the program's own code, against the board stand-in.
+''' </summary>
+Public Class BoardsTests
+
+    Private Shared ReadOnly ThreeBoards As String() = {
+        "01 LC-1001 Silo-North 1 9 125.4 21.5",
+        "02 LC-1002 Silo-South 1 6 98.7 22.0",
+        "0A LC-1010 Mixer-with-a-long-name 7 12 40 24.0 73=bags"}
+
+    <Fact>
+    Public Sub PortSelectionListsTheSerialPortsOfThisMachine()
+        Using bus As New Bus(ThreeBoards)
+            GlobalConsts.F_SEL_PRT.ShowPorts(1)
+            Assert.Contains("Communications Port (COM7)", GlobalConsts.F_SEL_PRT.Port_LIST.Items.Cast(Of String)())
+            Assert.Equal(7, GlobalConsts.F_SEL_PRT.GetPortNumber_From_Name("Communications Port (COM7)"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DiscoveryFindsEveryBoardAndTheCardVersion()
+        Using bus As New Bus(ThreeBoards)
+            Assert.True(bus.Discover())
+            Assert.Equal({"01", "02", "0A"}, ELRELIO_BAT_COMMON.RS485addr_Arr)
+            Assert.Equal(":01", ELRELIO_BAT_COMMON.sRS485addr)
+            Assert.Equal("ELRELIO-BAT V3.10", TwoOrMoreAddresses.Get_Version(""))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BoardInitReadsSerialNumberNameUnitAndResolution()
+        Using bus As New Bus(ThreeBoards)
+            Assert.True(bus.Discover())
+            GlobalConsts.Init_Resolution()
+            GlobalConsts.Init_Calib_Name_R_Command()
+            Assert.Equal("LC-1001", TwoOrMoreAddresses.Get_Serial_Number(""))
+            Assert.Equal("Silo-North", GlobalConsts.GetCalibrationName())
+            Assert.Equal("kg", TwoOrMoreAddresses.Get_Weight_unit())
+            Assert.Equal("0.1", TwoOrMoreAddresses.Get_Weight_Resolution())
+            ' A name over several words and a user-defined unit (code 7, then "#GU").
+            ELRELIO_BAT_COMMON.sRS485addr = ":0A"
+            Assert.Equal("Mixer-with-a-long-name", GlobalConsts.GetCalibrationName())
+            Assert.Equal("bags", TwoOrMoreAddresses.Get_Weight_unit())
+            Assert.Equal("1", TwoOrMoreAddresses.Get_Weight_Resolution())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub WeightsAndTemperaturesComeFromEachBoard()
+        Using bus As New Bus(ThreeBoards)
+            Assert.True(bus.Discover())
+            ELRELIO_BAT_COMMON.sRS485addr = ":02"
+            Assert.Equal("98.70", ELRELIO_BAT_COMMON.Do_Send_command2("!", 0))
+            Assert.Equal("!", ELRELIO_BAT_COMMON.GlobalCommand)
+            Assert.Equal("22.0", ELRELIO_BAT_COMMON.Do_Send_command2("<", 0))
+            ' "#LW" repeats the last weight, which the general mode compares with it.
+            Assert.Equal("98.70", TwoOrMoreAddresses.GetLineFromSerialPortByCMD(":02#LW"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TareOnAndOffChangeTheWeightAndTheTareStatus()
+        Using bus As New Bus(ThreeBoards)
+            Assert.True(bus.Discover())
+            Assert.Equal("170", GlobalConsts.Master_M_Form.Get_TareStatus())
+            Assert.Equal("z", ELRELIO_BAT_COMMON.Do_Send_command2("z", 0))
+            Assert.Equal("85", GlobalConsts.Master_M_Form.Get_TareStatus())
+            Assert.Equal("0.0", ELRELIO_BAT_COMMON.Do_Send_command2("!", 0))
+            Assert.Equal("Z", ELRELIO_BAT_COMMON.Do_Send_command2("Z", 0))
+            Assert.Equal("125.4", ELRELIO_BAT_COMMON.Do_Send_command2("!", 0))
+        End Using
+    End Sub
+
+End Class

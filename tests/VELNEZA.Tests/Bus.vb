@@ -1,0 +1,52 @@
+''' <summary>
+''' A folder with the board stand-in (boards, built beside the tests) answering on its COM7, made
+''' the program's folder and current directory, with the forms made as GlobalConsts.Main makes them.
+''' </summary>
+Friend Class Bus
+    Implements IDisposable
+
+    Public Const Port As Integer = 7
+    Public ReadOnly Folder As String
+    Public ReadOnly Received As New List(Of String)
+    Private ReadOnly StandIn As Process
+
+    Public Sub New(ParamArray boards() As String)
+        Folder = Path.Combine(Path.GetTempPath(), "velneza-" & Guid.NewGuid().ToString("N"), "app")
+        Directory.CreateDirectory(Folder)
+        File.WriteAllLines(Path.Combine(Folder, "boards.txt"), boards)
+        ' The program's own setting: how many boards answer ":??", so it need not wait 5 s.
+        File.WriteAllText(Path.Combine(Folder, PortList.csMaximalExpectedNumberOfLoadCells_txt),
+                          PortList.csMaximalExpectedNumberOfLoadCells & boards.Length)
+        StandIn = Process.Start(New ProcessStartInfo(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "boards"), "boards.txt COM" & Port) With {
+            .WorkingDirectory = Folder, .UseShellExecute = False, .RedirectStandardOutput = True})
+        AddHandler StandIn.OutputDataReceived, Sub(s, e)
+                                                   SyncLock Received
+                                                       Received.Add(e.Data)
+                                                   End SyncLock
+                                               End Sub
+        StandIn.BeginOutputReadLine()
+        Do Until File.Exists(Path.Combine(Folder, "COM" & Port))
+            Threading.Thread.Sleep(10)
+        Loop
+
+        Directory.SetCurrentDirectory(Folder)
+        GlobalConsts.zast = New frmWelcome()
+        GlobalConsts.Master_M_Form = New frm_ELRELIO_BAT_BASIC_DISPLAY()
+        GlobalConsts.F_SEL_PRT = New frmInitELRELIOPort()
+        GlobalConsts.Frm_SingleELRELIO_BAT = New ELRELIO_BAT_RS485ADDR()
+        GlobalConsts.ApplDir = Folder
+        PortList.ApplicationFolder = Folder
+        PortList.qLastPortConfig_fileFull = Directory.GetParent(Folder).FullName & "\" & GlobalConsts.cLastPortConfig_txt
+    End Sub
+
+    ''' <summary>Opens the port and discovers the boards, as the start-up does.</summary>
+    Public Function Discover() As Boolean
+        Return TwoOrMoreAddresses.Is_ELRELIO_Port(Port)
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        GlobalConsts.Master_M_Form.SerialPort2.Close()
+        StandIn.Kill()
+        StandIn.WaitForExit()
+    End Sub
+End Class
