@@ -496,6 +496,8 @@ M01:
                     ' The temporary names carry no folder, so they resolve against the current
                     ' directory, not ApplDir.
                     Do__Copy(selectedDataLoggerFileName2, P003)
+                    ' Mono's Shell finds no program by its bare name: there it is named by its folder.
+                    If Type.GetType("Mono.Runtime") IsNot Nothing Then P001 = Path.Combine(ApplDir, P001)
                     Shell(P001 & " " & P003, vbHide, True, -1)
 
                     Delay(1222)
