@@ -9,4 +9,4 @@ done
 packages=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')
 cd "$here/tests/VELNEZA.Tests/bin/Debug/net48"
 LD_PRELOAD=$PWD/libptyshim.so MONO_IOMAP=all mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
-    VELNEZA.Tests.dll "$here/tests/CreateExcelFile.Tests/bin/Debug/net48/CreateExcelFile.Tests.dll" -parallel none "$@"
+    VELNEZA.Tests.dll "$here/tests/CreateExcelFile.Tests/bin/Debug/net48/CreateExcelFile.Tests.dll" -parallel none -noshadow "$@"

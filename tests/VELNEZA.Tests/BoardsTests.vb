@@ -71,4 +71,39 @@ Public Class BoardsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub SaveWritesTheReportsAndTheWorkbook()
+        Using bus As New Bus("01 LC-1001 Silo-North 1 9 125.4 21.5", "02 LC-1002 Silo-South 1 6 98.7 22.0")
+            Assert.True(bus.Discover())
+            Dim form = GlobalConsts.Master_M_Form
+            ' As the start-up leaves it: boards counted, the form shown (its start-up done).
+            Bus.SetField(form, "TotalBoards", ELRELIO_BAT_COMMON.RS485addr_Arr.Length)
+            Bus.SetField(form, "Activated_form_Flag", True)
+            form.Show()
+            form.CreateAllBoards2()
+            form.Do_InitGeneralMode()
+            form.Do_GeneralMode2()
+            form.Do_GeneralMode2()
+            ' The row's Save: the file chosen in the dialog, then the UTF8 report (and from it the
+            ' .xlsx) and the ANSI one.
+            Dim report = Path.Combine(bus.Folder, "report.txt")
+            Bus.SetField(form, "SelectedDataLoggerFileName", report)
+            Bus.SetField(form, "TodayNow", Now)
+            Bus.SetField(form, "selectedBoard", 1)
+            form.Do_saveData(vbTab, "")
+            form.Do_saveData("", "")
+            Assert.Contains("Silo-North", File.ReadAllText(Path.Combine(bus.Folder, "report-ANSI.txt")))
+            Dim sheet = New OfficeOpenXml.ExcelPackage(New FileInfo(Path.Combine(bus.Folder, "report.xlsx"))).Workbook.Worksheets(1)
+            Assert.Equal("Silo-North", sheet.Cells("A3").Text.Trim())
+            Assert.Equal(125.4, sheet.Cells("C3").GetValue(Of Double)(), 3)
+            ' Save All: every board's weight and temperature, and the total.
+            Bus.SetField(form, "selectedBoard", 0)
+            form.Do_saveData(vbTab, form.Get_TotalWeight(), form.Get_ALL_Temperatures())
+            sheet = New OfficeOpenXml.ExcelPackage(New FileInfo(Path.Combine(bus.Folder, "report.xlsx"))).Workbook.Worksheets(1)
+            Assert.Equal("Silo-South", sheet.Cells("A6").Text.Trim())
+            Assert.Equal(22.0, sheet.Cells("D6").GetValue(Of Double)(), 3)
+            Assert.Equal(224.1, sheet.Cells("B8").GetValue(Of Double)(), 3)
+        End Using
+    End Sub
+
 End Class

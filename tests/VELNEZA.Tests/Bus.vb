@@ -11,8 +11,7 @@ Friend Class Bus
     Private ReadOnly StandIn As Process
 
     Public Sub New(ParamArray boards() As String)
-        Folder = Path.Combine(Path.GetTempPath(), "velneza-" & Guid.NewGuid().ToString("N"), "app")
-        Directory.CreateDirectory(Folder)
+        Folder = CopyOfProgram()
         File.WriteAllLines(Path.Combine(Folder, "boards.txt"), boards)
         ' The program's own setting: how many boards answer ":??", so it need not wait 5 s.
         File.WriteAllText(Path.Combine(Folder, PortList.csMaximalExpectedNumberOfLoadCells_txt),
@@ -39,10 +38,25 @@ Friend Class Bus
         PortList.qLastPortConfig_fileFull = Directory.GetParent(Folder).FullName & "\" & GlobalConsts.cLastPortConfig_txt
     End Sub
 
+    ''' <summary>A fresh folder holding the program, built beside the tests, less leaveOut.</summary>
+    Public Shared Function CopyOfProgram(Optional leaveOut As String = "") As String
+        Dim copy = Path.Combine(Path.GetTempPath(), "velneza-" & Guid.NewGuid().ToString("N"), "app")
+        Directory.CreateDirectory(copy)
+        For Each file In Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory)
+            If Path.GetFileName(file) <> leaveOut Then IO.File.Copy(file, Path.Combine(copy, Path.GetFileName(file)))
+        Next
+        Return copy
+    End Function
+
     ''' <summary>Opens the port and discovers the boards, as the start-up does.</summary>
     Public Function Discover() As Boolean
         Return TwoOrMoreAddresses.Is_ELRELIO_Port(Port)
     End Function
+
+    ''' <summary>Sets a field that the form keeps private.</summary>
+    Public Shared Sub SetField(form As Object, name As String, value As Object)
+        form.GetType().GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(form, value)
+    End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         GlobalConsts.Master_M_Form.SerialPort2.Close()

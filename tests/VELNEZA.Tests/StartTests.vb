@@ -4,17 +4,12 @@
 Public Class StartTests
 
     Private Shared Function StartCopy(Optional leaveOut As String = "") As Process
-        Dim folder = Path.Combine(Path.GetTempPath(), "velneza-" & Guid.NewGuid().ToString("N"), "app")
-        Directory.CreateDirectory(folder)
-        For Each file In Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory)
-            If Path.GetFileName(file) <> leaveOut Then IO.File.Copy(file, Path.Combine(folder, Path.GetFileName(file)))
-        Next
         Dim root = AppDomain.CurrentDomain.BaseDirectory
         Do Until IO.File.Exists(Path.Combine(root, "start.sh"))
             root = Path.GetDirectoryName(root.TrimEnd("/"c))
         Loop
         Dim start As New ProcessStartInfo(Path.Combine(root, "start.sh")) With {.UseShellExecute = False}
-        start.EnvironmentVariables("VELNEZA_DIR") = folder
+        start.EnvironmentVariables("VELNEZA_DIR") = Bus.CopyOfProgram(leaveOut)
         Return Process.Start(start)
     End Function
 
