@@ -8,6 +8,11 @@ Public Class BoardsTests
         "02 LC-1002 Silo-South 1 6 98.7 22.0",
         "0A LC-1010 Mixer-with-a-long-name 7 12 40 24.0 73=bags"}
 
+    ' The general mode asks the user when the units differ: these boards share theirs.
+    Private Shared ReadOnly SameUnitBoards As String() = {
+        "01 LC-1001 Silo-North 1 9 125.4 21.5",
+        "02 LC-1002 Silo-South 1 6 98.7 22.0"}
+
     <Fact>
     Public Sub PortSelectionListsTheSerialPortsOfThisMachine()
         Using bus As New Bus(ThreeBoards)
@@ -73,15 +78,8 @@ Public Class BoardsTests
 
     <Fact>
     Public Sub SaveWritesTheReportsAndTheWorkbook()
-        Using bus As New Bus("01 LC-1001 Silo-North 1 9 125.4 21.5", "02 LC-1002 Silo-South 1 6 98.7 22.0")
-            Assert.True(bus.Discover())
-            Dim form = GlobalConsts.Master_M_Form
-            ' As the start-up leaves it: boards counted, the form shown (its start-up done).
-            Bus.SetField(form, "TotalBoards", ELRELIO_BAT_COMMON.RS485addr_Arr.Length)
-            Bus.SetField(form, "Activated_form_Flag", True)
-            form.Show()
-            form.CreateAllBoards2()
-            form.Do_InitGeneralMode()
+        Using bus As New Bus(SameUnitBoards)
+            Dim form = bus.StartGeneralMode()
             form.Do_GeneralMode2()
             form.Do_GeneralMode2()
             ' The row's Save: the file chosen in the dialog, then the UTF8 report (and from it the
@@ -103,6 +101,36 @@ Public Class BoardsTests
             Assert.Equal("Silo-South", sheet.Cells("A6").Text.Trim())
             Assert.Equal(22.0, sheet.Cells("D6").GetValue(Of Double)(), 3)
             Assert.Equal(224.1, sheet.Cells("B8").GetValue(Of Double)(), 3)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UpdateDateTimeSetsTheClockOfEveryBoard()
+        Using bus As New Bus(SameUnitBoards)
+            Dim form = bus.StartGeneralMode()
+            form.Do_RefreshDateTime()
+            For Each address In {":01", ":02"}
+                ELRELIO_BAT_COMMON.sRS485addr = address
+                Assert.Equal(CStr(Now.Year), ELRELIO_BAT_COMMON.ReadELRELIO_BAT_Param(ELRELIO_BAT_COMMON.dtRTCYEAR))
+                Assert.Equal(CStr(Now.Day), ELRELIO_BAT_COMMON.ReadELRELIO_BAT_Param(ELRELIO_BAT_COMMON.dtRTCDAY))
+                Assert.Equal(CStr(Now.Hour), ELRELIO_BAT_COMMON.ReadELRELIO_BAT_Param(ELRELIO_BAT_COMMON.dtRTCHOUR))
+            Next
+            Assert.Contains("< :02k", bus.Received)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TestDataAreSavedEveryNPassesOfBasicDisplaySettings()
+        Using bus As New Bus(SameUnitBoards)
+            File.WriteAllLines(Path.Combine(bus.Folder, "BasicDisplaySettings.txt"), {"Basic display settings", "Save test data every N passes: 1"})
+            Dim form = bus.StartGeneralMode()
+            For pass = 1 To 3
+                form.Do_GeneralMode2()
+            Next
+            Assert.Equal(frm_ELRELIO_BAT_BASIC_DISPLAY.ST_DL_Par.SaveTestData, Bus.GetField(form, "CurrST_DL_Par"))
+            form.Do_saveTestData2()
+            Dim saved = Directory.GetFiles(Path.Combine(bus.Folder, "..", "ELRELIO-BAT-BASIC-TEST-DATA"), "Test-*")
+            Assert.Contains("#02 LC-1002 Silo-South", File.ReadAllText(Assert.Single(saved)))
         End Using
     End Sub
 

@@ -53,10 +53,29 @@ Friend Class Bus
         Return TwoOrMoreAddresses.Is_ELRELIO_Port(Port)
     End Function
 
+    ''' <summary>
+    ''' Discovers the boards and brings the main form to its general mode, as the start-up and OK
+    ''' leave it: boards counted, the form shown (its start-up done), the boards' rows made and read.
+    ''' </summary>
+    Public Function StartGeneralMode() As frm_ELRELIO_BAT_BASIC_DISPLAY
+        Assert.True(Discover())
+        Dim form = GlobalConsts.Master_M_Form
+        SetField(form, "TotalBoards", ELRELIO_BAT_COMMON.RS485addr_Arr.Length)
+        SetField(form, "Activated_form_Flag", True)
+        form.Show()
+        form.CreateAllBoards2()
+        form.Do_InitGeneralMode()
+        Return form
+    End Function
+
     ''' <summary>Sets a field that the form keeps private.</summary>
     Public Shared Sub SetField(form As Object, name As String, value As Object)
         form.GetType().GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(form, value)
     End Sub
+
+    Public Shared Function GetField(form As Object, name As String) As Object
+        Return form.GetType().GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form)
+    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
         GlobalConsts.Master_M_Form.SerialPort2.Close()
