@@ -343,6 +343,12 @@ WhilePortName:
         Dim flagCMDnotExec As Boolean = False
         Dim iFirstChar As Integer = 0
 
+        ' In simulation mode the boards of SimulatingBoards.txt, "(R)" ones included, are the list.
+        If Flag_SimulationLotOfBoards Then
+            Do_SimulatingRS485Addr()
+            Return sRS485addr
+        End If
+
         flagCMDnotExec = False
         receivedData = ""
         receivedDataCounter = 0
