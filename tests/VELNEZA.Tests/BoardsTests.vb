@@ -134,4 +134,46 @@ Public Class BoardsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub SimulatedBoardsAnswerFromTheFileAndRealOnesFromThePort()
+        Using bus As New Bus(SameUnitBoards)
+            File.WriteAllLines(Path.Combine(bus.Folder, SimulatingBoards.csSimulatingBoardsFile), {
+                "address, SrNr, CN, unit, resolution, capacity, weight, temperature, real",
+                "01, LC-1001, Silo-North, 1, 9, 1000, 125.4, 21.5, (R)",
+                "02, SIM-0002, Simulated-South, 1, 9, 1000, 77.7, 30.5, -",
+                "End"})
+            ' The program says "Simulation Mode" when it reads the file; OK goes on.
+            Process.Start("xdotool", "search --sync --name ^Info$ windowfocus --sync key Return")
+            Try
+                Assert.True(SimulatingBoards.Sim_Read_SimulatingBoards())
+                Assert.True(bus.Discover())
+                Assert.Equal({"01", "02"}, ELRELIO_BAT_COMMON.RS485addr_Arr)
+                ELRELIO_BAT_COMMON.sRS485addr = ":02"
+                Assert.Equal("SIM-0002", TwoOrMoreAddresses.Get_Serial_Number(""))
+                Assert.Equal("77.7", ELRELIO_BAT_COMMON.Do_Send_command2("!", 0))
+                Assert.Equal("30.5", ELRELIO_BAT_COMMON.Do_Send_command2("<", 0))
+                ELRELIO_BAT_COMMON.sRS485addr = ":01"
+                Assert.Equal("21.5", ELRELIO_BAT_COMMON.Do_Send_command2("<", 0))
+                Assert.Equal("9", ELRELIO_BAT_COMMON.ReadELRELIO_BAT_Param("05"))
+                Assert.DoesNotContain("< :??", bus.Received)
+                Assert.Contains("< :01<", bus.Received)
+                Assert.DoesNotContain("< :02<", bus.Received)
+            Finally
+                SimulatingBoards.Flag_SimulationLotOfBoards = False
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheInvalidAddressFileNamesTheFaultyAddress()
+        Using bus As New Bus(SameUnitBoards)
+            File.WriteAllLines(Path.Combine(bus.Folder, "simulateInvalidRS485addrFile.txt"),
+                               {"valid_Hex_RS485Address: 01", "invalid_Hex_RS485Address: 4F"})
+            TwoOrMoreAddresses.Read_simulateInvalidRS485addrFile()
+            Assert.Equal("4F", TwoOrMoreAddresses.invalid_Hex_RS485Address)
+            File.Delete(Path.Combine(bus.Folder, "simulateInvalidRS485addrFile.txt"))
+            TwoOrMoreAddresses.invalid_Hex_RS485Address = "3A"
+        End Using
+    End Sub
+
 End Class
