@@ -78,6 +78,8 @@ Friend Class Bus
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        GlobalConsts.Master_M_Form.Hide()
+        GlobalConsts.zast.Hide()
         GlobalConsts.Master_M_Form.SerialPort2.Close()
         StandIn.Kill()
         StandIn.WaitForExit()
