@@ -9,7 +9,9 @@ here=$(cd "$(dirname "$0")" && pwd)
 out=$here/002_VELNEZA/src/bin/Debug/net48
 [ -f "$out/VELNEZA.exe" ] || dotnet build "$here/002_VELNEZA/src/VELNEZA.vbproj" >/dev/null
 cd "${VELNEZA_DIR:-$out}"
-if ! xprop -root _NET_SUPPORTING_WM_CHECK 2>/dev/null | grep -q "window id"; then
+# A window manager names its own window on the root window (the name outlives it, so check both).
+wm_window=$(xprop -root _NET_SUPPORTING_WM_CHECK 2>/dev/null | sed -n 's/.*window id # //p')
+if [ -z "$wm_window" ] || ! xprop -id "$wm_window" >/dev/null 2>&1; then
     openbox & wm=$!
     sleep 1
 fi

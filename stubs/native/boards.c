@@ -201,6 +201,7 @@ static void handle(const char *line)
     int i;
 
     printf("< %s\n", line);
+    fflush(stdout);
     if (line[0] != ':')
         return;
     if (strcmp(line, ":??") == 0) {
