@@ -18,12 +18,7 @@ Friend Class Bus
                           PortList.csMaximalExpectedNumberOfLoadCells & boards.Length)
         StandIn = Process.Start(New ProcessStartInfo(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "boards"), "boards.txt COM" & Port) With {
             .WorkingDirectory = Folder, .UseShellExecute = False, .RedirectStandardOutput = True})
-        AddHandler StandIn.OutputDataReceived, Sub(s, e)
-                                                   SyncLock Received
-                                                       Received.Add(e.Data)
-                                                   End SyncLock
-                                               End Sub
-        StandIn.BeginOutputReadLine()
+        Collect(StandIn, Received)
         Do Until File.Exists(Path.Combine(Folder, "COM" & Port))
             Threading.Thread.Sleep(10)
         Loop
@@ -47,6 +42,16 @@ Friend Class Bus
         Next
         Return copy
     End Function
+
+    ''' <summary>Adds each line that process prints to lines (the stand-in prints what it receives).</summary>
+    Public Shared Sub Collect(process As Process, lines As List(Of String))
+        AddHandler process.OutputDataReceived, Sub(s, e)
+                                                   SyncLock lines
+                                                       lines.Add(e.Data)
+                                                   End SyncLock
+                                               End Sub
+        process.BeginOutputReadLine()
+    End Sub
 
     ''' <summary>Opens the port and discovers the boards, as the start-up does.</summary>
     Public Function Discover() As Boolean

@@ -24,12 +24,7 @@ Public Class StartTests
         File.WriteAllLines(Path.Combine(Folder, "boards.txt"), {"01 LC-1001 Silo-North 1 9 125.4 21.5", "05 LC-1005 Hopper 1 6 12.34 23.5"})
         start.EnvironmentVariables("BOARDS") = Path.Combine(Folder, "boards.txt")
         Dim program = Process.Start(start)
-        AddHandler program.OutputDataReceived, Sub(s, e)
-                                                   SyncLock Bus
-                                                       Bus.Add(e.Data)
-                                                   End SyncLock
-                                               End Sub
-        program.BeginOutputReadLine()
+        VELNEZA.Tests.Bus.Collect(program, Bus)
         Return program
     End Function
 
