@@ -783,8 +783,8 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
             Dim LastSelectedFolder As String = ""
 
             j = fname.LastIndexOf(Path.DirectorySeparatorChar)
-            ' A folder separator ("\" on Windows) is required after the first character. Otherwise the selection is
-            ' rejected and the state returns to GeneralMode.
+            ' A folder separator ("\" on Windows) is required after the first character. Otherwise the
+            ' selection is rejected and the state returns to GeneralMode.
             If (j > 0) Then
                 Try
                     F_filter = fname.Substring(j + 1)

@@ -483,13 +483,13 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
                     ' arrives to its handler while the port is open.
                     If Type.GetType("Mono.Runtime") IsNot Nothing Then
                         Call New Threading.Thread(Sub()
-                                            Try
-                                                While SerialPort2.IsOpen
-                                                    If SerialPort2.BytesToRead > 0 Then SerialPort1_DataReceived(SerialPort2, Nothing) Else Threading.Thread.Sleep(1)
-                                                End While
-                                            Catch
-                                            End Try
-                                        End Sub) With {.IsBackground = True}.Start()
+                                                      Try
+                                                          While SerialPort2.IsOpen
+                                                              If SerialPort2.BytesToRead > 0 Then SerialPort1_DataReceived(SerialPort2, Nothing) Else Threading.Thread.Sleep(1)
+                                                          End While
+                                                      Catch
+                                                      End Try
+                                                  End Sub) With {.IsBackground = True}.Start()
                     End If
                     BtnInit.Enabled = False
                     BtnWrite.Enabled = True
