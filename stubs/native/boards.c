@@ -5,8 +5,9 @@
      address serial-number calibration-name unit resolution weight temperature [param=value ...]
 
    Commands are ":" + 2-hex-digit address + command + CR; ":??" lists all addresses. Replies end
-   in CR and go out at the pace of a 9600-baud line. Tare, written parameters and the real-time
-   clock (parameters 291-297, latched by "k") are kept while it runs.
+   in CR; each goes out whole, after the time its characters take on a 9600-baud line. Tare,
+   written parameters and the real-time clock (parameters 291-297, latched by "k") are kept while
+   it runs.
    Usage: boards BOARDS-FILE LINK */
 #define _GNU_SOURCE
 #include <fcntl.h>
@@ -101,17 +102,19 @@ static void load_boards(const char *file)
     fclose(f);
 }
 
-/* One character at a time, about 1 ms apart, as a 9600-baud line delivers them. */
+/* The reply whole, after the time its characters take on a 9600-baud line (about 1 ms each), as
+   a USB serial adapter hands it on. */
 static void send_reply(const char *text)
 {
-    struct timespec gap = { 0, 1042000 };
+    long line_ns = 1042000L * (long)strlen(text);
+    struct timespec line_time = { line_ns / 1000000000L, line_ns % 1000000000L };
+    ssize_t written;
     printf("> %s\n", text);
     fflush(stdout);
-    for (; *text; text++) {
-        if (write(out_fd, text, 1) != 1)
+    nanosleep(&line_time, NULL);
+    for (; *text; text += written)
+        if ((written = write(out_fd, text, strlen(text))) <= 0)
             return;
-        nanosleep(&gap, NULL);
-    }
 }
 
 static int decimals_of(struct board *b)

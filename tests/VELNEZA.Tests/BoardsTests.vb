@@ -143,9 +143,10 @@ Public Class BoardsTests
                 "02, SIM-0002, Simulated-South, 1, 9, 1000, 77.7, 30.5, -",
                 "End"})
             ' The program says "Simulation Mode" when it reads the file; OK goes on.
-            Process.Start("xdotool", "search --sync --name ^Info$ windowfocus --sync key Return")
+            Dim pressOk = Threading.Tasks.Task.Run(Sub() Bus.Press("^Info$", "Return"))
             Try
                 Assert.True(SimulatingBoards.Sim_Read_SimulatingBoards())
+                pressOk.Wait()
                 Assert.True(bus.Discover())
                 Assert.Equal({"01", "02"}, ELRELIO_BAT_COMMON.RS485addr_Arr)
                 ELRELIO_BAT_COMMON.sRS485addr = ":02"

@@ -19,9 +19,15 @@ Friend Class Bus
         StandIn = Process.Start(New ProcessStartInfo(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "boards"), "boards.txt COM" & Port) With {
             .WorkingDirectory = Folder, .UseShellExecute = False, .RedirectStandardOutput = True})
         Collect(StandIn, Received)
-        Do Until File.Exists(Path.Combine(Folder, "COM" & Port))
+        ' The stand-in says how many boards it answers for once its COM7 is there.
+        For tries = 1 To 1000
+            SyncLock Received
+                If Received.Count > 0 Then Exit For
+            End SyncLock
             Threading.Thread.Sleep(10)
-        Loop
+        Next
+        If Received.Count = 0 Then StandIn.Kill()
+        Assert.NotEmpty(Received)
 
         Directory.SetCurrentDirectory(Folder)
         GlobalConsts.zast = New frmWelcome()
@@ -31,6 +37,11 @@ Friend Class Bus
         GlobalConsts.ApplDir = Folder
         PortList.ApplicationFolder = Folder
         PortList.qLastPortConfig_fileFull = Directory.GetParent(Folder).FullName & "\" & GlobalConsts.cLastPortConfig_txt
+        ' The main form shown, its start-up done, as when the program reads the bus: the port's
+        ' reader thread hands each reply to the form's thread (Invoke), and the program's waits
+        ' count both steps.
+        SetField(GlobalConsts.Master_M_Form, "Activated_form_Flag", True)
+        GlobalConsts.Master_M_Form.Show()
     End Sub
 
     ''' <summary>A fresh folder holding the program, built beside the tests, less leaveOut.</summary>
@@ -53,6 +64,44 @@ Friend Class Bus
         process.BeginOutputReadLine()
     End Sub
 
+    ''' <summary>Runs command, for at most 60 s (then it is ended); gives its exit code and output.</summary>
+    Public Shared Function Run(command As String, arguments As String, ByRef output As String) As Integer
+        Using started = Process.Start(New ProcessStartInfo(command, arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Dim text = started.StandardOutput.ReadToEndAsync()
+            If Not started.WaitForExit(60000) Then started.Kill()
+            started.WaitForExit()
+            output = text.Result
+            Return started.ExitCode
+        End Using
+    End Function
+
+    Public Shared Function Xdotool(arguments As String) As String
+        Dim output As String = Nothing
+        Assert.True(Run("xdotool", arguments, output) = 0, "xdotool " & arguments)
+        Return output
+    End Function
+
+    ''' <summary>
+    ''' Types keys into the shown window whose name matches name, once it is activated, and again
+    ''' (10 tries at the most) until done holds within 3 s: by default, until that window is gone.
+    ''' </summary>
+    Public Shared Sub Press(name As String, keys As String, Optional done As Func(Of Boolean) = Nothing)
+        Dim search = "search --onlyvisible --name """ & name & """"
+        If done Is Nothing Then done = Function() Run("xdotool", search, Nothing) <> 0
+        For tries = 1 To 10
+            ' The keys in an xdotool of their own: an X error (the window gone before it was
+            ' activated) ends xdotool at once, which would leave a key it pressed held down.
+            If Run("xdotool", search.Replace("search", "search --sync") & " windowactivate --sync", Nothing) = 0 Then
+                Run("xdotool", "key " & keys, Nothing)
+            End If
+            For waits = 1 To 15
+                If done() Then Return
+                Threading.Thread.Sleep(200)
+            Next
+        Next
+        Assert.True(False, "xdotool could not type " & keys & " into " & name)
+    End Sub
+
     ''' <summary>Opens the port and discovers the boards, as the start-up does.</summary>
     Public Function Discover() As Boolean
         Return TwoOrMoreAddresses.Is_ELRELIO_Port(Port)
@@ -60,14 +109,12 @@ Friend Class Bus
 
     ''' <summary>
     ''' Discovers the boards and brings the main form to its general mode, as the start-up and OK
-    ''' leave it: boards counted, the form shown (its start-up done), the boards' rows made and read.
+    ''' leave it: boards counted, the boards' rows made and read.
     ''' </summary>
     Public Function StartGeneralMode() As frm_ELRELIO_BAT_BASIC_DISPLAY
         Assert.True(Discover())
         Dim form = GlobalConsts.Master_M_Form
         SetField(form, "TotalBoards", ELRELIO_BAT_COMMON.RS485addr_Arr.Length)
-        SetField(form, "Activated_form_Flag", True)
-        form.Show()
         form.CreateAllBoards2()
         form.Do_InitGeneralMode()
         Return form

@@ -18,7 +18,8 @@ Public Class StartTests
         Do Until File.Exists(Path.Combine(root, "start.sh"))
             root = Path.GetDirectoryName(root.TrimEnd("/"c))
         Loop
-        Dim start As New ProcessStartInfo(Path.Combine(root, "start.sh")) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        ' In a process group of its own (setsid keeps the id), which Stop_ ends whole.
+        Dim start As New ProcessStartInfo("setsid", Path.Combine(root, "start.sh")) With {.UseShellExecute = False, .RedirectStandardOutput = True}
         start.EnvironmentVariables("VELNEZA_DIR") = Folder
         ' Boards of one unit: with mixed units the program first tells the user of them.
         File.WriteAllLines(Path.Combine(Folder, "boards.txt"), {"01 LC-1001 Silo-North 1 9 125.4 21.5", "05 LC-1005 Hopper 1 6 12.34 23.5"})
@@ -30,41 +31,34 @@ Public Class StartTests
 
     ''' <summary>Starts the program on the remembered port COM7, as after an earlier run.</summary>
     Private Function StartOnRememberedPort(ParamArray settings() As String) As Process
-        Dim program = StartCopy("", settings)
-        File.WriteAllLines(Path.Combine(Directory.GetParent(Folder).FullName, GlobalConsts.cLastPortConfig_txt),
-                           {"LastPortsConfigELRELIO-WIM", "Communications Port (COM7)", "EndLastPortsNumberConfig", "RS485StartBaudrate:9600"})
-        Return program
+        Dim lastPort = {"LastPortsConfigELRELIO-WIM", "Communications Port (COM7)", "EndLastPortsNumberConfig", "RS485StartBaudrate:9600", ""}
+        Return StartCopy("", settings.Concat({"../" & GlobalConsts.cLastPortConfig_txt & "|" & String.Join(vbLf, lastPort)}).ToArray())
     End Function
 
-    Private Shared Function Xdotool(arguments As String) As String
-        Using run = Process.Start(New ProcessStartInfo("xdotool", arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True})
-            If Not run.WaitForExit(60000) Then run.Kill()
-            Assert.True(run.HasExited AndAlso run.ExitCode = 0, "xdotool " & arguments)
-            Return run.StandardOutput.ReadToEnd()
-        End Using
-    End Function
-
-    Private Function Received(line As String) As Boolean
-        For tries = 1 To 60
+    ''' <summary>Waits (seconds at the most) for a line of the stand-in's, from its line from on, that starts with line.</summary>
+    Private Function Received(line As String, Optional from As Integer = 0, Optional seconds As Integer = 60) As Boolean
+        For tries = 0 To seconds * 10
             SyncLock Bus
-                If Bus.Contains(line) Then Return True
+                If Bus.Skip(from).Any(Function(heard) heard IsNot Nothing AndAlso heard.StartsWith(line)) Then Return True
             End SyncLock
-            Threading.Thread.Sleep(1000)
+            Threading.Thread.Sleep(100)
         Next
         Return False
     End Function
 
+    ''' <summary>Ends start.sh's process group: the program, the stand-in and what else runs yet.</summary>
     Private Shared Sub Stop_(program As Process)
-        If Not program.HasExited Then Process.Start("pkill", "-P " & program.Id & " -x mono").WaitForExit()
-        program.WaitForExit()
+        VELNEZA.Tests.Bus.Run("kill", "-TERM -- -" & program.Id, Nothing)
+        If Not program.WaitForExit(20000) Then VELNEZA.Tests.Bus.Run("kill", "-KILL -- -" & program.Id, Nothing)
+        program.WaitForExit(20000)
     End Sub
 
     <Fact>
     Public Sub StartShowsTheSplashThenThePortSelection()
         Using program = StartCopy("")
             Try
-                Xdotool("search --sync --name ""^Welcome to ELRELIO-BAT-BASIC-DISPLAY""")
-                Xdotool("search --sync --name ""^Port Selection$""")
+                VELNEZA.Tests.Bus.Xdotool("search --sync --onlyvisible --name ""^Welcome to ELRELIO-BAT-BASIC-DISPLAY""")
+                VELNEZA.Tests.Bus.Xdotool("search --sync --onlyvisible --name ""^Port Selection$""")
                 Assert.False(program.HasExited)
             Finally
                 Stop_(program)
@@ -75,9 +69,12 @@ Public Class StartTests
     <Fact>
     Public Sub WithoutSDManTheProgramSaysSoAndEnds()
         Using program = StartCopy("SDMan.dll")
-            Xdotool("search --sync --name ""^Attention$""")
-            Xdotool("key Return")
-            Assert.True(program.WaitForExit(20000))
+            Try
+                VELNEZA.Tests.Bus.Press("^Attention$", "Return")
+                Assert.True(program.WaitForExit(20000))
+            Finally
+                Stop_(program)
+            End Try
         End Using
     End Sub
 
@@ -85,14 +82,14 @@ Public Class StartTests
     Public Sub CloudStartWaitsForTheHelloOfTheMaster()
         Using program = StartOnRememberedPort(Cloud.csUseCloud_txt & "|")
             Try
-                Xdotool("search --sync --name ""^BASIC DISPLAY CLOUD START$""")
+                VELNEZA.Tests.Bus.Xdotool("search --sync --onlyvisible --name ""^BASIC DISPLAY CLOUD START$""")
                 SyncLock Bus
                     Assert.DoesNotContain("< :??", Bus)
                 End SyncLock
-                Xdotool("key Return")
+                VELNEZA.Tests.Bus.Press("^BASIC DISPLAY CLOUD START$", "Return")
                 Assert.True(Received("< :40#HL"))
                 Assert.True(Received("< :??"))
-                Xdotool("search --sync --name ""^ELRELIO-BAT-BASIC-DISPLAY-CLOUD-V2.00, Card version""")
+                VELNEZA.Tests.Bus.Xdotool("search --sync --onlyvisible --name ""^ELRELIO-BAT-BASIC-DISPLAY-CLOUD-V2.00, Card version""")
             Finally
                 Stop_(program)
             End Try
@@ -103,14 +100,18 @@ Public Class StartTests
     Public Sub ExitAsksThenEndsWithTheLogsWritten()
         Using program = StartOnRememberedPort()
             Try
-                Dim main = Xdotool("search --sync --name ""^ELRELIO-BAT-BASIC-DISPLAY-V2.00, Card version""").Split()(0)
-                Assert.True(Received("< :01R05"))
-                Threading.Thread.Sleep(3000)
-                Xdotool("key Return")
+                Dim main = "^ELRELIO-BAT-BASIC-DISPLAY-V2.00, Card.version ELRELIO-BAT V3.10$"
+                ' The unit is the last reading before the count of load cells and OK, the default
+                ' button; the bus is silent until OK is taken, then the boards are read.
+                Assert.True(Received("< :01R02"))
+                Dim heard As Integer
+                SyncLock Bus
+                    heard = Bus.Count
+                End SyncLock
+                VELNEZA.Tests.Bus.Press(main, "Return", Function() Received("< :", heard, 0))
                 Assert.True(Received("< :05!"))
-                Xdotool("windowactivate --sync " & main & " key alt+F4")
-                Xdotool("search --sync --name ""^Attention$""")
-                Xdotool("key Tab Return")
+                VELNEZA.Tests.Bus.Press(main, "alt+F4", Function() VELNEZA.Tests.Bus.Run("xdotool", "search --onlyvisible --name ^Attention$", Nothing) = 0)
+                VELNEZA.Tests.Bus.Press("^Attention$", "Tab Return")
                 Assert.True(program.WaitForExit(20000))
                 Assert.Contains("End_Application", File.ReadAllText(Path.Combine(Folder, "ErrorLogFile7.txt")))
             Finally
