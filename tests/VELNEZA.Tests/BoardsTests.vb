@@ -105,6 +105,36 @@ Public Class BoardsTests
     End Sub
 
     <Fact>
+    Public Sub TheTotalVariantShowsAndSavesTheSumOfAllBoards()
+        Using bus As New Bus(SameUnitBoards)
+            ' As UseTotal.txt in the program's folder sets it at the start.
+            BD_Total.Flag_Show_Total_Option = True
+            Try
+                Dim form = bus.StartGeneralMode()
+                For pass = 1 To 3
+                    form.Do_GeneralMode2()
+                Next
+                Assert.True(form.btnShowTotalWeght.Visible)
+                Assert.False(form.btnSaveAll.Visible)
+                form.btnShowTotalWeght.PerformClick()
+                Assert.Equal(frm_ELRELIO_BAT_BASIC_DISPLAY.ST_DL_Par.ShowTotalWeight2, Bus.GetField(form, "CurrST_DL_Par"))
+                form.Do_ShowSelectedBoard()
+                Assert.Equal("224.1", GlobalConsts.Frm_SingleELRELIO_BAT.DLED_Weight.Text.Trim())
+                ' The view's Save, once the file is chosen.
+                Bus.SetField(form, "SelectedDataLoggerFileName", Path.Combine(bus.Folder, "total.txt"))
+                Bus.SetField(form, "TodayNow", Now)
+                GlobalConsts.Frm_SingleELRELIO_BAT.Flag_Save_OneBoard = True
+                form.Do_ShowSelectedBoard()
+                Dim report = File.ReadAllLines(Path.Combine(bus.Folder, "total-ANSI.txt"))
+                Assert.StartsWith("Total of 2 load cell(s) info", report(0))
+                Assert.Matches("^Total: +224\.1 +kg", Assert.Single(report, Function(line) line.StartsWith("Total:")))
+            Finally
+                BD_Total.Flag_Show_Total_Option = False
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub UpdateDateTimeSetsTheClockOfEveryBoard()
         Using bus As New Bus(SameUnitBoards)
             Dim form = bus.StartGeneralMode()
