@@ -36,7 +36,7 @@ Public Class StartTests
         Return StartCopy("", settings.Concat({"../" & GlobalConsts.cLastPortConfig_txt & "|" & String.Join(vbLf, lastPort)}).ToArray())
     End Function
 
-    ''' <summary>Waits (seconds at the most) for a line of the stand-in's, from its line from on, that starts with line.</summary>
+    ''' <summary>Waits (seconds at the most) for a line of the stand-in's, past its first from lines, that starts with line.</summary>
     Private Function Received(line As String, Optional from As Integer = 0, Optional seconds As Integer = 60) As Boolean
         For tries = 0 To seconds * 10
             SyncLock Bus
