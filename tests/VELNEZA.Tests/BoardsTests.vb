@@ -129,6 +129,9 @@ Public Class BoardsTests
                 Assert.StartsWith("Total of 2 load cell(s) info", report(0))
                 Assert.Matches("^Total: +224\.1 +kg", Assert.Single(report, Function(line) line.StartsWith("Total:")))
             Finally
+                ' Back to all boards, as the view's Show All leaves the program.
+                GlobalConsts.Frm_SingleELRELIO_BAT.btnShowAllBoards.PerformClick()
+                GlobalConsts.Master_M_Form.Do_ShowSelectedBoard()
                 BD_Total.Flag_Show_Total_Option = False
             End Try
         End Using
