@@ -130,6 +130,9 @@ Friend Class Bus
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        ' Hidden only once the window manager has taken the shown form, or it would show it still.
+        Threading.Thread.Sleep(500)
+        Windows.Forms.Application.DoEvents()
         GlobalConsts.Master_M_Form.Hide()
         GlobalConsts.zast.Hide()
         GlobalConsts.Master_M_Form.SerialPort2.Close()
