@@ -77,28 +77,33 @@ Friend Class Bus
 
     Public Shared Function Xdotool(arguments As String) As String
         Dim output As String = Nothing
-        Assert.True(Run("xdotool", arguments, output) = 0, "xdotool " & arguments)
+        ' Once more when it fails: a window closing under its search ends xdotool with an X error.
+        Assert.True(Run("xdotool", arguments, output) = 0 OrElse Run("xdotool", arguments, output) = 0, "xdotool " & arguments)
         Return output
     End Function
 
     ''' <summary>
     ''' Types keys into the shown window whose name matches name, once it is activated, and again
-    ''' (10 tries at the most) until done holds within 3 s: by default, until that window is gone.
+    ''' (for 2 minutes at the most) until done holds within 3 s: by default, until that window is gone.
     ''' </summary>
     Public Shared Sub Press(name As String, keys As String, Optional done As Func(Of Boolean) = Nothing)
         Dim search = "search --onlyvisible --name """ & name & """"
-        If done Is Nothing Then done = Function() Run("xdotool", search, Nothing) <> 0
-        For tries = 1 To 10
+        ' Gone when not found twice: a window closing under its search ends xdotool with an X error.
+        If done Is Nothing Then done = Function() Run("xdotool", search, Nothing) <> 0 AndAlso Run("xdotool", search, Nothing) <> 0
+        Dim pressed = False
+        Dim watch = Stopwatch.StartNew()
+        Do While watch.Elapsed.TotalMinutes < 2
             ' The keys in an xdotool of their own: an X error (the window gone before it was
             ' activated) ends xdotool at once, which would leave a key it pressed held down.
             If Run("xdotool", search.Replace("search", "search --sync") & " windowactivate --sync", Nothing) = 0 Then
                 Run("xdotool", "key " & keys, Nothing)
+                pressed = True
             End If
             For waits = 1 To 15
-                If done() Then Return
+                If pressed AndAlso done() Then Return
                 Threading.Thread.Sleep(200)
             Next
-        Next
+        Loop
         Assert.True(False, "xdotool could not type " & keys & " into " & name)
     End Sub
 
@@ -130,12 +135,14 @@ Friend Class Bus
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        ' Hidden only once the window manager has taken the shown form, or it would show it still.
-        Threading.Thread.Sleep(500)
-        Windows.Forms.Application.DoEvents()
-        GlobalConsts.Master_M_Form.Hide()
-        GlobalConsts.zast.Hide()
         GlobalConsts.Master_M_Form.SerialPort2.Close()
+        ' Every window of the runner's own hidden, and the hiding sent to the X server (DoEvents
+        ' flushes what Xlib holds back): the runner's main form has the program's title, and the
+        ' start tests' keys would go to it while it stays on the display.
+        For Each form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().ToList()
+            form.Hide()
+        Next
+        Windows.Forms.Application.DoEvents()
         StandIn.Kill()
         StandIn.WaitForExit()
     End Sub
