@@ -10,6 +10,9 @@ Public Class StartTests
     ''' <summary>Starts a copy of the program, less leaveOut, with the settings files given.</summary>
     Private Function StartCopy(leaveOut As String, ParamArray settings() As String) As Process
         Folder = VELNEZA.Tests.Bus.CopyOfProgram(leaveOut)
+        ' Boards of one unit, unless a setting says otherwise: with mixed units the program first
+        ' tells the user of them.
+        File.WriteAllLines(Path.Combine(Folder, "boards.txt"), {"01 LC-1001 Silo-North 1 9 125.4 21.5", "05 LC-1005 Hopper 1 6 12.34 23.5"})
         For Each setting In settings
             Dim nameAndText = setting.Split({"|"c}, 2)
             File.WriteAllText(Path.Combine(Folder, nameAndText(0)), nameAndText(1))
@@ -21,8 +24,6 @@ Public Class StartTests
         ' In a process group of its own (setsid keeps the id), which Stop_ ends whole.
         Dim start As New ProcessStartInfo("setsid", Path.Combine(root, "start.sh")) With {.UseShellExecute = False, .RedirectStandardOutput = True}
         start.EnvironmentVariables("VELNEZA_DIR") = Folder
-        ' Boards of one unit: with mixed units the program first tells the user of them.
-        File.WriteAllLines(Path.Combine(Folder, "boards.txt"), {"01 LC-1001 Silo-North 1 9 125.4 21.5", "05 LC-1005 Hopper 1 6 12.34 23.5"})
         start.EnvironmentVariables("BOARDS") = Path.Combine(Folder, "boards.txt")
         Dim program = Process.Start(start)
         VELNEZA.Tests.Bus.Collect(program, Bus)
@@ -118,9 +119,44 @@ Public Class StartTests
                 PressOk()
                 Assert.True(Received("< :05!"))
                 VELNEZA.Tests.Bus.Press(MainWindow, "alt+F4", Function() VELNEZA.Tests.Bus.Run("xdotool", "search --onlyvisible --name ^Attention$", Nothing) = 0)
-                VELNEZA.Tests.Bus.Press("^Attention$", "Tab Return")
+                ' A click on Yes: keys typed while the box sets its focus can go to No, the default.
+                VELNEZA.Tests.Bus.Xdotool("search --sync --onlyvisible --name ""^Yes$"" mousemove --window %1 10 10 click 1")
                 Assert.True(program.WaitForExit(20000))
                 Assert.Contains("End_Application", File.ReadAllText(Path.Combine(Folder, "ErrorLogFile7.txt")))
+            Finally
+                Stop_(program)
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ABoardsViewOpensInFrontAfterAMessageOverTheMainWindow()
+        ' Boards of two units: the program tells of them in a message box over its main window.
+        Using program = StartOnRememberedPort("boards.txt|01 LC-1001 Silo-North 1 9 125.4 21.5" & vbLf & "05 LC-1005 Hopper 7 6 12.34 23.5 73=bags" & vbLf)
+            Try
+                PressOk()
+                VELNEZA.Tests.Bus.Press("^Weighing units information$", "Return")
+                ' A board opens after the first pass over all boards.
+                Assert.True(Received("< :05!"))
+                Dim firstPass As Integer
+                SyncLock Bus
+                    firstPass = Bus.Count
+                End SyncLock
+                Assert.True(Received("< :01!", firstPass))
+                Dim main = VELNEZA.Tests.Bus.Xdotool("search --onlyvisible --name """ & MainWindow & """").Trim()
+                ' A click on the first row's address box, 50 pixels wide (CreateAllBoards2).
+                Dim tree As String = Nothing
+                VELNEZA.Tests.Bus.Run("xwininfo", "-tree -id " & main, tree)
+                Dim address = tree.Split({vbLf}, StringSplitOptions.None).Where(Function(line) line.Contains(" 50x23+")) _
+                    .Select(Function(line) line.Trim().Split().Last().Split("+"c)).OrderBy(Function(place) CInt(place(2))).First()
+                VELNEZA.Tests.Bus.Xdotool("mousemove " & (CInt(address(1)) + 10) & " " & (CInt(address(2)) + 10))
+                VELNEZA.Tests.Bus.Xdotool("click 1")
+                VELNEZA.Tests.Bus.Xdotool("search --sync --onlyvisible --name ""Board #01$""")
+                ' The main window is minimized under the board's view, and stays so.
+                Threading.Thread.Sleep(2000)
+                Dim state As String = Nothing
+                VELNEZA.Tests.Bus.Run("xprop", "-id " & main & " WM_STATE", state)
+                Assert.Contains("Iconic", state)
             Finally
                 Stop_(program)
             End Try
