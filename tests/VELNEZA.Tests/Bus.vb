@@ -48,9 +48,9 @@ Friend Class Bus
     Public Shared Function CopyOfProgram(Optional leaveOut As String = "") As String
         Dim copy = Path.Combine(Path.GetTempPath(), "velneza-" & Guid.NewGuid().ToString("N"), "app")
         Directory.CreateDirectory(copy)
-        For Each file In Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory)
-            If Path.GetFileName(file) <> leaveOut Then IO.File.Copy(file, Path.Combine(copy, Path.GetFileName(file)))
-        Next
+        ' cp, not File.Copy: Mono's File.Copy was seen looping for good on sendfile, the copy 1 KB short.
+        Assert.Equal(0, Run("cp", "-a """ & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, ".") & """ """ & copy & """", Nothing))
+        If leaveOut <> "" Then IO.File.Delete(Path.Combine(copy, leaveOut))
         Return copy
     End Function
 
