@@ -87,15 +87,15 @@ Friend Class Bus
     ''' (for 2 minutes at the most) until done holds within 3 s: by default, until that window is gone.
     ''' </summary>
     Public Shared Sub Press(name As String, keys As String, Optional done As Func(Of Boolean) = Nothing)
-        Dim search = "search --onlyvisible --name """ & name & """"
+        Dim window = "--onlyvisible --name """ & name & """"
         ' Gone when not found twice: a window closing under its search ends xdotool with an X error.
-        If done Is Nothing Then done = Function() Run("xdotool", search, Nothing) <> 0 AndAlso Run("xdotool", search, Nothing) <> 0
+        If done Is Nothing Then done = Function() Run("xdotool", "search " & window, Nothing) <> 0 AndAlso Run("xdotool", "search " & window, Nothing) <> 0
         Dim pressed = False
         Dim watch = Stopwatch.StartNew()
         Do While watch.Elapsed.TotalMinutes < 2
             ' The keys in an xdotool of their own: an X error (the window gone before it was
             ' activated) ends xdotool at once, which would leave a key it pressed held down.
-            If Run("xdotool", search.Replace("search", "search --sync") & " windowactivate --sync", Nothing) = 0 Then
+            If Run("xdotool", "search --sync " & window & " windowactivate --sync", Nothing) = 0 Then
                 Run("xdotool", "key " & keys, Nothing)
                 pressed = True
             End If
