@@ -327,6 +327,8 @@ Public Class ELRELIO_BAT_RS485ADDR
         End If
         If (RS485.btnSaveAll.Visible And Flag_Show_Total_Option = True) Then '20.03.2020
             RS485.WindowState = FormWindowState.Normal
+        Else
+            RS485.MinimizeUnderTheSingleView()
         End If
         RS485 = Nothing
     End Sub

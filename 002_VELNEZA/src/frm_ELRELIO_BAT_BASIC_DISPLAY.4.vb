@@ -421,16 +421,21 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
             Frm_SingleELRELIO_BAT.Text() = sApplName & ", Card-Version " & Versions_Arr(selected_loadCell) & " " & sHeader
             '=================================================
             Frm_SingleELRELIO_BAT.Show()
-            ' Mono: a message box or file dialog shown over this modal form clears its modal context,
-            ' and Mono then activates it again as soon as another form is, so it never stays
-            ' minimized. A context of its own again lets the single view stay in front.
-            If Type.GetType("Mono.Runtime") IsNot Nothing Then
-                GetType(Form).GetField("context", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Me, New ApplicationContext())
-            End If
-            ' The main form stays minimized while the single view is shown. Do_ShowSelectedBoard
-            ' restores it once that view is hidden.
-            Me.WindowState = System.Windows.Forms.FormWindowState.Minimized
+            MinimizeUnderTheSingleView()
         End If
+    End Sub
+    ''' <summary>
+    ''' The main form stays minimized while the single view is shown. Do_ShowSelectedBoard
+    ''' restores it once that view is hidden.
+    ''' </summary>
+    Friend Sub MinimizeUnderTheSingleView()
+        ' Mono: a message box or file dialog shown over this modal form clears its modal context,
+        ' and Mono then activates it again as soon as another form is, so it never stays
+        ' minimized. A context of its own again lets the single view stay in front.
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then
+            GetType(Form).GetField("context", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Me, New ApplicationContext())
+        End If
+        Me.WindowState = System.Windows.Forms.FormWindowState.Minimized
     End Sub
     Public Sub Do_ShowSelectedBoard()
         Dim sMethodeName As String = "Do_ShowSelectedBoard()"

@@ -38,11 +38,11 @@ Public Class StartTests
 
     ''' <summary>Waits (seconds at the most) for a line of the stand-in's, past its first from lines, that starts with line.</summary>
     Private Function Received(line As String, Optional from As Integer = 0, Optional seconds As Integer = 60) As Boolean
-        For tries = 0 To seconds * 10
+        For tries = 0 To seconds * 100
             SyncLock Bus
                 If Bus.Skip(from).Any(Function(heard) heard IsNot Nothing AndAlso heard.StartsWith(line)) Then Return True
             End SyncLock
-            Threading.Thread.Sleep(100)
+            Threading.Thread.Sleep(10)
         Next
         Return False
     End Function
@@ -150,11 +150,26 @@ Public Class StartTests
                 Dim address = tree.Split({vbLf}, StringSplitOptions.None).Where(Function(line) line.Contains(" 50x23+")) _
                     .Select(Function(line) line.Trim().Split().Last().Split("+"c)).OrderBy(Function(place) CInt(place(2))).First()
                 VELNEZA.Tests.Bus.Xdotool("mousemove " & (CInt(address(1)) + 10) & " " & (CInt(address(2)) + 10))
+                ' Clicked in the 200 ms between two passes (TimerMainLoop), after the last board's
+                ' temperature: a click taken while the program waits for a reply opens the board's
+                ' view inside that wait, and the wait then takes the view's reply for its own.
+                SyncLock Bus
+                    firstPass = Bus.Count
+                End SyncLock
+                Assert.True(Received("< :05<", firstPass))
+                Threading.Thread.Sleep(50)
                 VELNEZA.Tests.Bus.Xdotool("click 1")
                 VELNEZA.Tests.Bus.Xdotool("search --sync --onlyvisible --name ""Board #01$""")
                 ' The main window is minimized under the board's view, and stays so.
                 Threading.Thread.Sleep(2000)
                 Dim state As String = Nothing
+                VELNEZA.Tests.Bus.Run("xprop", "-id " & main & " WM_STATE", state)
+                Assert.Contains("Iconic", state)
+                ' So it stays after a Save from the board's view, once the file dialog is closed.
+                VELNEZA.Tests.Bus.Xdotool("search --sync --onlyvisible --name ""^Save$"" mousemove --window %1 10 10 click 1")
+                VELNEZA.Tests.Bus.Press("^Select File Name to save the readings$", "Return")
+                Threading.Thread.Sleep(2000)
+                Assert.NotEmpty(Directory.GetFiles(Path.Combine(Folder, "..", "ELRELIO-BAT-BASIC-DISPLAY-DATA"), "*-UTF8.txt"))
                 VELNEZA.Tests.Bus.Run("xprop", "-id " & main & " WM_STATE", state)
                 Assert.Contains("Iconic", state)
             Finally
