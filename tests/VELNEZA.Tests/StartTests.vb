@@ -47,6 +47,13 @@ Public Class StartTests
         Return False
     End Function
 
+    ''' <summary>The count of the stand-in's lines so far.</summary>
+    Private Function Heard() As Integer
+        SyncLock Bus
+            Return Bus.Count
+        End SyncLock
+    End Function
+
     Private Const MainWindow As String = "^ELRELIO-BAT-BASIC-DISPLAY-V2.00, Card.version ELRELIO-BAT V3.10$"
 
     ''' <summary>
@@ -55,11 +62,8 @@ Public Class StartTests
     ''' </summary>
     Private Sub PressOk()
         Assert.True(Received("< :01R02"))
-        Dim heard As Integer
-        SyncLock Bus
-            heard = Bus.Count
-        End SyncLock
-        VELNEZA.Tests.Bus.Press(MainWindow, "Return", Function() Received("< :", heard, 0))
+        Dim before = Heard()
+        VELNEZA.Tests.Bus.Press(MainWindow, "Return", Function() Received("< :", before, 0))
     End Sub
 
     ''' <summary>Ends start.sh's process group: the program, the stand-in and what else runs yet.</summary>
@@ -138,11 +142,7 @@ Public Class StartTests
                 VELNEZA.Tests.Bus.Press("^Weighing units information$", "Return")
                 ' A board opens after the first pass over all boards.
                 Assert.True(Received("< :05!"))
-                Dim firstPass As Integer
-                SyncLock Bus
-                    firstPass = Bus.Count
-                End SyncLock
-                Assert.True(Received("< :01!", firstPass))
+                Assert.True(Received("< :01!", Heard()))
                 Dim main = VELNEZA.Tests.Bus.Xdotool("search --onlyvisible --name """ & MainWindow & """").Trim()
                 ' A click on the first row's address box, 50 pixels wide (CreateAllBoards2).
                 Dim tree As String = Nothing
@@ -153,10 +153,7 @@ Public Class StartTests
                 ' Clicked in the 200 ms between two passes (TimerMainLoop), after the last board's
                 ' temperature: a click taken while the program waits for a reply opens the board's
                 ' view inside that wait, and the wait then takes the view's reply for its own.
-                SyncLock Bus
-                    firstPass = Bus.Count
-                End SyncLock
-                Assert.True(Received("< :05<", firstPass))
+                Assert.True(Received("< :05<", Heard()))
                 Threading.Thread.Sleep(50)
                 VELNEZA.Tests.Bus.Xdotool("click 1")
                 VELNEZA.Tests.Bus.Xdotool("search --sync --onlyvisible --name ""Board #01$""")
