@@ -554,7 +554,7 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
                 ' until the text is appended.
                 Me.Invoke(x, New Object() {(text)})
             Else
-                Me.RichTextBox2.Text += text
+                Me.RichTextBox2.Text = text
                 receivedData += text
             End If
         Catch ex As Exception
