@@ -44,9 +44,9 @@ namespace Create_Excel_File
 		void Init(string[] args) {
 			if (args.Length != 0) {
 				txtFile = args[0];
-				// The output name only changes when the input name contains ".txt"; otherwise the
-				// workbook overwrites nothing but gets the same name as the input.
-				xlsxFile = txtFile.Replace(".txt", ".xlsx");
+				// The output takes the input's name with the extension ".xlsx", so the workbook never
+				// overwrites the report it is made from.
+				xlsxFile = Path.ChangeExtension(txtFile, ".xlsx");
 			}
 			// Every line is read up front; StartSingle needs at least three lines, and StartTotal
 			// at least six.
@@ -233,8 +233,8 @@ namespace Create_Excel_File
 						Console.WriteLine(ex.Message);
 					}
 				}
-				worksheet.Cells["B8"].Style.HorizontalAlignment = ExcelHorizontalAlignment.Right;
-				worksheet.Cells["B9"].Style.HorizontalAlignment = ExcelHorizontalAlignment.Right;
+				worksheet.Cells["B" + (5 + loop)].Style.HorizontalAlignment = ExcelHorizontalAlignment.Right;
+				worksheet.Cells["B" + (6 + loop)].Style.HorizontalAlignment = ExcelHorizontalAlignment.Right;
 				data.Clear();
 				// With the loop count above, these two lines are the last two of the file; rows 5
 				// + loop and 6 + loop follow straight after the item rows.

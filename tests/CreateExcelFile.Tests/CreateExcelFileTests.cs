@@ -4,14 +4,16 @@ using OfficeOpenXml;
 using Xunit;
 
 // Create-Excel-File run as VELNEZA runs it: "Create-Excel-File.exe xslFile.txt" in a folder that
-// holds the tab-separated report, then the .xlsx read back.
+// holds the tab-separated report (or under another name), then the .xlsx read back.
 public class CreateExcelFileTests
 {
-    static ExcelWorksheet Run(string folder, params string[] lines)
+    static ExcelWorksheet Run(string folder, params string[] lines) => RunOn(folder, "xslFile.txt", lines);
+
+    static ExcelWorksheet RunOn(string folder, string report, params string[] lines)
     {
         Directory.CreateDirectory(folder);
-        File.WriteAllLines(Path.Combine(folder, "xslFile.txt"), lines);
-        var start = new ProcessStartInfo(Path.Combine(System.AppDomain.CurrentDomain.BaseDirectory, "Create-Excel-File.exe"), "xslFile.txt")
+        File.WriteAllLines(Path.Combine(folder, report), lines);
+        var start = new ProcessStartInfo(Path.Combine(System.AppDomain.CurrentDomain.BaseDirectory, "Create-Excel-File.exe"), report)
         {
             WorkingDirectory = folder, UseShellExecute = false, RedirectStandardOutput = true
         };
@@ -20,7 +22,7 @@ public class CreateExcelFileTests
             tool.StandardOutput.ReadToEnd();
             tool.WaitForExit();
         }
-        return new ExcelPackage(new FileInfo(Path.Combine(folder, "xslFile.xlsx"))).Workbook.Worksheets["worksheet1"];
+        return new ExcelPackage(new FileInfo(Path.Combine(folder, Path.ChangeExtension(report, ".xlsx")))).Workbook.Worksheets["worksheet1"];
     }
 
     static string Folder(string name) => Path.Combine(Path.GetTempPath(), "cef-" + name + "-" + Process.GetCurrentProcess().Id);
@@ -66,5 +68,14 @@ public class CreateExcelFileTests
         Assert.Equal("Load cell info", sheet.Cells["A1"].Text);
         Assert.Equal("Product ID", sheet.Cells["A2"].Text.Trim());
         Assert.Null(sheet.Cells["A3"].Value);
+    }
+
+    [Fact]
+    public void AReportNamedWithoutTxtIsKeptBesideItsWorkbook()
+    {
+        var folder = Folder("named");
+        var sheet = RunOn(folder, "report", "Load cell info\t", "Product ID \t Date/Time \t");
+        Assert.Equal("Load cell info", sheet.Cells["A1"].Text);
+        Assert.Equal("Load cell info\t", File.ReadAllLines(Path.Combine(folder, "report"))[0]);
     }
 }
