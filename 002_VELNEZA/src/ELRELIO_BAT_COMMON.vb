@@ -541,9 +541,10 @@ Exit_Try:
                 End If
             End If
             ' Later entries show ">>" unless the caller sets subName again. Every exception here
-            ' is swallowed, so logging never fails the caller.
+            ' is swallowed, once the log is closed, so logging never fails the caller.
             subName = ">>"
         Catch ex As Exception
+            FileClose(FileID)
         End Try
     End Sub
 

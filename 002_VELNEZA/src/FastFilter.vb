@@ -201,10 +201,10 @@ Module FastFilter
 
                 Case WgtStatus.Wgt_OutOfRange
                     If Math.Abs(DisplayWeight - slowBufferAver) > fslowDeltaStable Then
-                        ' A departure beyond ffastDeltaChangedWgt times the band counts as a new
-                        ' load. Both buffers are refilled with this reading, so the display jumps
-                        ' at once instead of lagging over a full buffer.
-                        If Math.Abs(DisplayWeight - slowBufferAver) > (ffastDeltaChangedWgt * fslowDeltaStable) Then
+                        ' A departure beyond ffastDeltaChangedWgt (ifastDeltaChangedWgtFactor times
+                        ' the band) counts as a new load. Both buffers are refilled with this
+                        ' reading, so the display jumps at once instead of lagging over a full buffer.
+                        If Math.Abs(DisplayWeight - slowBufferAver) > ffastDeltaChangedWgt Then
                             Call init_slowBuffer(newWgt)
                             Call init_fastBuffer(newWgt)
                             DisplayWeight = newWgt
@@ -329,12 +329,13 @@ Module FastFilter
                 FileOpen(f, s, OpenMode.Input)
 
                 ' Each call reads the next line and only strips the name without checking it, so
-                ' the file must list these five values in exactly this order.
-                slowBufferSize = Get_iParamFromFastFilterCongig(f, "slowBufferSize")
-                fastBufferSize = Get_iParamFromFastFilterCongig(f, "fastBufferSize")
-                islowDeltaStableFactor = Get_iParamFromFastFilterCongig(f, "islowDeltaStableFactor")
-                ifastDeltaChangedWgtFactor = Get_iParamFromFastFilterCongig(f, "ifastDeltaChangedWgtFactor")
-                fMostWeightIsMore = Get_fParamFromFastFilterCongig(f, "fMostWeightIsMore")
+                ' the file must list these five values in exactly this order. A value the file
+                ' lacks keeps its default.
+                slowBufferSize = Get_iParamFromFastFilterCongig(f, "slowBufferSize", slowBufferSize)
+                fastBufferSize = Get_iParamFromFastFilterCongig(f, "fastBufferSize", fastBufferSize)
+                islowDeltaStableFactor = Get_iParamFromFastFilterCongig(f, "islowDeltaStableFactor", islowDeltaStableFactor)
+                ifastDeltaChangedWgtFactor = Get_iParamFromFastFilterCongig(f, "ifastDeltaChangedWgtFactor", ifastDeltaChangedWgtFactor)
+                fMostWeightIsMore = Get_fParamFromFastFilterCongig(f, "fMostWeightIsMore", fMostWeightIsMore)
             Catch ex As Exception
             End Try
         End If
@@ -356,24 +357,24 @@ Module FastFilter
     End Function
 
 
-    Public Function Get_iParamFromFastFilterCongig(ByVal iFL As Integer, ByVal paramName As String) As Integer
+    Public Function Get_iParamFromFastFilterCongig(ByVal iFL As Integer, ByVal paramName As String, ByVal iDefault As Integer) As Integer
         Dim S1 As String = Get_sParamFromFastFilterCongig(iFL, paramName)
         If IsNumeric2(S1) Then
             Return S1
         Else
-            ' Nothing converts to 0, so a value IsNumeric2 rejects yields 0, not the default.
-            Return Nothing
+            ' A missing line (read as "") or a value IsNumeric2 rejects yields the default.
+            Return iDefault
         End If
     End Function
 
-    Public Function Get_fParamFromFastFilterCongig(ByVal iFL As Integer, ByVal paramName As String) As Single
+    Public Function Get_fParamFromFastFilterCongig(ByVal iFL As Integer, ByVal paramName As String, ByVal fDefault As Single) As Single
 
         Dim S1 As String = Get_sParamFromFastFilterCongig(iFL, paramName)
 
         If IsNumeric2(S1) Then
             Return S1
         Else
-            Return Nothing
+            Return fDefault
         End If
 
     End Function

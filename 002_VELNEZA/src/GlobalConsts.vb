@@ -313,9 +313,9 @@ Module GlobalConsts
     Public Const cW1031_Calibration_name1_3 As String = "w281" & vbCr
     Public Const cR1032_Calibration_name1_3 As String = "r282" & vbCr
     Public Const cW1032_Calibration_name1_3 As String = "w282" & vbCr
-    Public Const cR1033_Calibration_name1_3 As String = "r233" & vbCr
+    Public Const cR1033_Calibration_name1_3 As String = "r283" & vbCr
     Public Const cW1033_Calibration_name1_3 As String = "w233" & vbCr
-    Public Const cR1034_Calibration_name1_3 As String = "r274" & vbCr
+    Public Const cR1034_Calibration_name1_3 As String = "r284" & vbCr
     Public Const cW1034_Calibration_name1_3 As String = "w274" & vbCr
     Public Const cR1035_Calibration_name1_3 As String = "r275" & vbCr
     Public Const cW1035_Calibration_name1_3 As String = "w275" & vbCr

@@ -17,8 +17,8 @@ Module KeepAlive
     Public Flag_got_hello As Boolean = False
 
     Public Sub InitCloudTexts()
-        ' The first line assigns rather than appends, so each call rebuilds the start message from
-        ' scratch.
+        ' The first line of each message assigns rather than appends, so each call rebuilds both
+        ' messages from scratch.
         csStartCloudMessage = "Make sure that battery and the cable with" & vbNewLine
         csStartCloudMessage = csStartCloudMessage & "the trigger switch are connected." & vbNewLine
         csStartCloudMessage = csStartCloudMessage & "In case the battery just was connected, " & vbNewLine
@@ -28,7 +28,7 @@ Module KeepAlive
         csStartCloudMessage = csStartCloudMessage & "(you should hear a confirmation beep)." & vbNewLine
         csStartCloudMessage = csStartCloudMessage & "The application should start." & vbNewLine
 
-        csNextCloudMessage = csNextCloudMessage & "press the trigger switch on the cable " & vbNewLine
+        csNextCloudMessage = "press the trigger switch on the cable " & vbNewLine
         csNextCloudMessage = csNextCloudMessage & "(you should hear a confirmation beep)." & vbNewLine
         csNextCloudMessage = csNextCloudMessage & "The application should start." & vbNewLine
 
@@ -47,6 +47,7 @@ Module KeepAlive
 
         ' This blocks until the user closes the dialog.
         frmStartCloudMessage.ShowDialog()
+        frmStartCloudMessage.Dispose()
 
     End Sub
 

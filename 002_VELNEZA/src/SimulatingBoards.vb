@@ -78,6 +78,7 @@ Module SimulatingBoards
             MessageBox.Show("Simulation Mode", "Info",
                             MessageBoxButtons.OK)
         Catch ex As Exception
+            FileClose(Nfile)
             Dim Msg As String = ex.Message
             Flag_SimulationLotOfBoards = False
         End Try
@@ -113,8 +114,9 @@ Module SimulatingBoards
             Exit Function
         End If
 
-        ' A board flagged "(R)" echoes "(R)" instead of simulated values.
-        If (Sim_Real_Arr(iNdeBoard) = "(R)") Then
+        ' A board flagged "(R)", or one the file does not list, echoes "(R)" instead of simulated
+        ' values.
+        If iNdeBoard < 0 OrElse (Sim_Real_Arr(iNdeBoard) = "(R)") Then
             Sim_ReadELRELIO_BAT_Param = "(R)"
             Exit Function
         End If
@@ -188,8 +190,8 @@ Module SimulatingBoards
             sRS485addr + "R" + cmd + vbCr
         Dim iNdeBoard As Integer = Sim_Get_IndeBy_RS485Addr(sRS485addr.Substring(1))
 
-        ' Here a "(R)" board yields an empty string rather than "(R)".
-        If (Sim_Real_Arr(iNdeBoard) = "(R)") Then
+        ' Here a "(R)" board, or one the file does not list, yields an empty string rather than "(R)".
+        If iNdeBoard < 0 OrElse (Sim_Real_Arr(iNdeBoard) = "(R)") Then
             Sim_Get_Serial_Number_OR_CN = ""
             Exit Function
         End If
@@ -216,7 +218,7 @@ Module SimulatingBoards
             sRS485addr + "R" + cmd + vbCr
         Dim iNdeBoard As Integer = Sim_Get_IndeBy_RS485Addr(sRS485addr.Substring(1))
 
-        If (Sim_Real_Arr(iNdeBoard) = "(R)") Then
+        If iNdeBoard < 0 OrElse (Sim_Real_Arr(iNdeBoard) = "(R)") Then
             Sim_Get_Weight_OR_Temp = ""
             Exit Function
         End If

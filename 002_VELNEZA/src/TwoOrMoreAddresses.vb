@@ -708,6 +708,7 @@ WholeRoutine:
             End If
 
         Catch ex As Exception
+            FileClose(i)
             Flag_simulate_Invalid_RS_485_address = False
 
         End Try

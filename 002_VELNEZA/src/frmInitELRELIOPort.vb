@@ -182,6 +182,7 @@ Public Class frmInitELRELIOPort
         ' Wrapping keeps the counter bounded.
         If LbLMsg_counter > 10000 Then LbLMsg_counter = 0
 
+        Dim previousFont As Drawing.Font = btnUserAction.Font
         If LbLMsg_counter Mod 10 = 0 Then
 
             LbLMsg.ForeColor = Color.Green
@@ -201,6 +202,8 @@ Public Class frmInitELRELIOPort
 
 
         End If
+        ' The button's font, its own since the designer set it, is released once replaced.
+        If btnUserAction.Font IsNot previousFont Then previousFont.Dispose()
 
     End Sub
 
@@ -498,9 +501,9 @@ Public Class frmInitELRELIOPort
                 Catch EEEE As Exception
                     FileClose(iDataFile)
                     ' A file shorter than four lines makes LineInput raise this error, which is
-                    ' matched by its message text. The file is deleted and the loop re-checks. Any
-                    ' other error goes to DoStop.
-                    If EEEE.Message = "Input past end of file." Then
+                    ' matched by its type (its message is in the system's language). The file is
+                    ' deleted and the loop re-checks. Any other error goes to DoStop.
+                    If TypeOf EEEE Is EndOfStreamException Then
 
                         iBaudRateCur = iBaudRateCur
                         sShortPortName_defined_Flag = False

@@ -270,9 +270,10 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
                 WinDirS = WinDirS & "0"
             Next
 
-            ' The buffer is prefilled with 255 characters and the API ends the path with a null
-            ' character. A missing null makes Substring throw, which ends in "Stop 1" and a
-            ' Nothing result.
+            ' The buffer is prefilled with 255 characters, its size is passed, and the API ends
+            ' the path with a null character. A missing null makes Substring throw, which ends in
+            ' "Stop 1" and a Nothing result.
+            bytRC = WinDirS.Length
             GetWindowsDirectory(WinDirS, bytRC)
             ind = WinDirS.IndexOf(ControlChars.NullChar)
             WinDirS = WinDirS.Substring(0, ind)
@@ -630,6 +631,7 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
     Private Sub Print_Exceptions(Sub_name As String, Exception_string As String)
 
         Dim Exception_Str As String = " In Sub : " & Sub_name & vbCrLf & Exception_string
+        App_To_ErrorLogFile(Exception_Str, 0)
 
 
     End Sub

@@ -601,7 +601,7 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
             sHeader = Do_Send_command2("!", 30 + iDelay12Param(selected_loadCell))
         End If
 
-        If GlobalCommand <> "!" Then
+        If GlobalCommand <> If(Flag_UseStableModeByBoard, "_", "!") Then
             Call AddNewWirelessCommErrLogFile("Read_and_Show_OneLC_Weight : ", " GlobalCommand <> !" & GlobalCommand)
         End If
         Call Delay(iDelay)

@@ -389,21 +389,25 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
         If (System.IO.File.Exists(fileName)) Then
 
             FileOpen(iFile, fileName, OpenMode.Input)
+            Try
+                ' The first line is skipped. The value is read from the second line.
+                mytxt = LineInput(iFile)
 
-            ' The first line is skipped. The value is read from the second line.
-            mytxt = LineInput(iFile)
+                mytxt = LineInput(iFile)
 
-            mytxt = LineInput(iFile)
-
-            ' ": " must appear after the first character. Otherwise an error is shown, and
-            ' iLoopCounterSaveTestLimit keeps its previous value.
-            If (mytxt.IndexOf(": ") > 0) Then
-                ' The text after the colon keeps its leading space and is converted implicitly.
-                ' For example, "Limit: 250" gives " 250", which becomes 250.
-                iLoopCounterSaveTestLimit = mytxt.Substring(mytxt.IndexOf(": ") + 1)
-            Else
-                S_t_o_pMessageBox(subName + "Err 2:", Nothing)
-            End If
+                ' ": " must appear after the first character. Otherwise an error is shown, and
+                ' iLoopCounterSaveTestLimit keeps its previous value.
+                If (mytxt.IndexOf(": ") > 0) Then
+                    ' The text after the colon keeps its leading space and is converted implicitly.
+                    ' For example, "Limit: 250" gives " 250", which becomes 250.
+                    iLoopCounterSaveTestLimit = mytxt.Substring(mytxt.IndexOf(": ") + 1)
+                Else
+                    S_t_o_pMessageBox(subName + "Err 2:", Nothing)
+                End If
+            Catch ex As Exception
+                ' A missing line or a value that is not a number is told like a missing ": ".
+                S_t_o_pMessageBox(subName + "Err 2:", ex)
+            End Try
 
             FileClose(iFile)
         Else

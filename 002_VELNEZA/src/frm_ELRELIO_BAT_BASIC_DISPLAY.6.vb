@@ -145,8 +145,8 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
             For i = 1 To TotalBoards
                 ProgressBarSaveAll.Value += iStep
                 ' txtName_Arr and Unit_Arr are 1-based, while the split weight and temperature
-                ' arrays are 0-based, hence i - 1. Too few items raise an exception, and the empty
-                ' Catch then returns the lines built so far.
+                ' arrays are 0-based, hence i - 1. Too few items raise an exception, which the
+                ' Catch passes on, so that the save fails instead of writing part of the report.
                 sLine = String.Format(ProductIdFormat, txtName_Arr(i).Text & TabOrNone)
                 sLine = sLine & String.Format(Wgt_Frc_Format, sWgt_Arr(i - 1) & "   " & TabOrNone)
                 sLine = sLine & String.Format(WgtUnit_Format, "  " & Unit_Arr(i) & TabOrNone)
@@ -187,7 +187,7 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
                 Get_Total_report += sLine
             End If
         Catch ex As Exception
-
+            Throw New Exception("The readings of the " & TotalBoards & " load cell(s) are incomplete.", ex)
         End Try
     End Function
 
@@ -464,7 +464,7 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
 
     Private Sub BtnInit_Click(sender As Object, e As EventArgs) Handles BtnInit.Click
         ' Init SerialPort
-        InitPort(CInt(ComboBox1.Text))
+        InitPort(CInt(ComboBox1.Text.Replace("COM", "")))
     End Sub
 
     Public Function InitPort(portNr As Integer) As Boolean
@@ -550,9 +550,9 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
             receivedDataCounter += 1
             If Me.RichTextBox2.InvokeRequired Then
                 Dim x As New SetTextCallback(AddressOf ReceivedText)
-                ' Invoke runs on the UI thread and waits there, so the serial event thread blocks
-                ' until the text is appended.
-                Me.Invoke(x, New Object() {(text)})
+                ' BeginInvoke queues the text for the UI thread without waiting, so the serial
+                ' event thread never blocks on a UI thread that is closing the port.
+                Me.BeginInvoke(x, New Object() {(text)})
             Else
                 Me.RichTextBox2.Text = text
                 receivedData += text

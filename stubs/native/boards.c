@@ -86,7 +86,7 @@ static void load_boards(const char *file)
         strcpy(b->params[34], "8388607");
         strcpy(b->params[73], "nan");
         pack_text(b, b->serial, 266, 5);
-        pack_text(b, b->name, 274, 9);
+        pack_text(b, b->name, 274, 11);
         for (rest = strtok(line + used, " \t\r\n"); rest; rest = strtok(NULL, " \t\r\n")) {
             char *eq = strchr(rest, '=');
             if (!eq || (p = atoi(rest)) <= 0 || p >= MAX_PARAMS)

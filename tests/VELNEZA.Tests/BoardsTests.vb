@@ -101,6 +101,20 @@ Public Class BoardsTests
             Assert.Equal("Silo-South", sheet.Cells("A6").Text.Trim())
             Assert.Equal(22.0, sheet.Cells("D6").GetValue(Of Double)(), 3)
             Assert.Equal(224.1, sheet.Cells("B8").GetValue(Of Double)(), 3)
+            ' A save that fails says so, and the last save stays on show: a report that cannot be
+            ' written, and readings short of a board (board 2 gave no weight).
+            Dim lastSave = Bus.GetField(form, "LastSaveDateTime")
+            Directory.CreateDirectory(Path.Combine(bus.Folder, "blocked-UTF8.txt"))
+            Bus.SetField(form, "SelectedDataLoggerFileName", Path.Combine(bus.Folder, "blocked.txt"))
+            For Each weights In {"125.4 224.1", "125.4 125.4"}
+                Bus.SetField(form, "TodayNow", Now.AddMinutes(1))
+                Dim pressOk = Threading.Tasks.Task.Run(Sub() Bus.Press("^Attention$", "Return"))
+                form.Do_saveData(vbTab, weights, "21.5 22.0")
+                pressOk.Wait()
+                Assert.Equal(lastSave, Bus.GetField(form, "LastSaveDateTime"))
+                Bus.SetField(form, "SelectedDataLoggerFileName", Path.Combine(bus.Folder, "short.txt"))
+            Next
+            Assert.False(File.Exists(Path.Combine(bus.Folder, "short.xlsx")))
         End Using
     End Sub
 

@@ -38,7 +38,7 @@ Friend Class Bus
         PortList.ApplicationFolder = Folder
         PortList.qLastPortConfig_fileFull = Directory.GetParent(Folder).FullName & "\" & GlobalConsts.cLastPortConfig_txt
         ' The main form shown, its start-up done, as when the program reads the bus: the port's
-        ' reader thread hands each reply to the form's thread (Invoke), and the program's waits
+        ' reader thread hands each reply to the form's thread (BeginInvoke), and the program's waits
         ' count both steps.
         SetField(GlobalConsts.Master_M_Form, "Activated_form_Flag", True)
         GlobalConsts.Master_M_Form.Show()

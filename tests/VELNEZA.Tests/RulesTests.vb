@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The rules the jobs rest on: the 3-characters-per-Int32 packing of serial numbers, the RS485
-''' address checks, and the replies that carry no value.
+''' address checks, the replies that carry no value, and the stable mode's filter.
 ''' </summary>
 Public Class RulesTests
 
@@ -36,6 +36,32 @@ Public Class RulesTests
             Assert.Equal("", TwoOrMoreAddresses.Do_Send_command("#ZF", 0))
             Assert.Equal(1, bus.Received.FindAll(Function(line) line = "< :40#ZF").Count)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub StableModeHoldsTheDisplayThenFollowsTheFastAverage()
+        Dim folder = Path.Combine(Path.GetTempPath(), "velneza-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Directory.SetCurrentDirectory(folder)
+        ' The four-line layout that Read_FastFilterConfig documents: fMostWeightIsMore keeps 0.7.
+        File.WriteAllLines("FastFilterConfig.txt", {"slowBufferSize:10", "fastBufferSize:4", "islowDeltaStableFactor: 10", "ifastDeltaChangedWgtFactor: 10"})
+        FastFilter.Read_FastFilterConfig()
+        FastFilter.gfResolutionFastFilter = 0.01
+        FastFilter.Create_FastFilterTest_txt()
+        FastFilter.slowBufferCounter = 0
+        FastFilter.Flag_UseStableModeByApplication = True
+        Try
+            For Each reading In {9.75, 9.75, 9.75, 9.75, 9.75, 10.25, 10.25, 10.25, 10.25, 10.25, 10}
+                FastFilter.ShowStableWeightOnDisplay(reading)
+            Next
+            ' Within the band of 0.1, and 7 of 10 readings (not more than 0.7) on one side: held.
+            Assert.Equal(10.0, CDbl(FastFilter.ShowStableWeightOnDisplay(10.25)), 3)
+            ' Out of the band, by less than 10 bands: the average of the last 4 readings.
+            FastFilter.ShowStableWeightOnDisplay(12)
+            Assert.Equal(11.0625, CDbl(FastFilter.ShowStableWeightOnDisplay(12)), 3)
+        Finally
+            FastFilter.Flag_UseStableModeByApplication = False
+        End Try
     End Sub
 
 End Class
