@@ -69,19 +69,19 @@ namespace Create_Excel_File
 
 
 				data.Add(splitted);
-				string cellRange = GetHeaderRange(splitted, "A", 1);
+				string cellRange = GetRowRange(splitted, "A", 1);
 				worksheet.Cells[cellRange].LoadFromArrays(data);
 				data.Clear();
 
 				splitted = line[1].Split(tab);
 				data.Add(splitted);
-				cellRange = GetHeaderRange(splitted, "A", 2);
+				cellRange = GetRowRange(splitted, "A", 2);
 				worksheet.Cells[cellRange].LoadFromArrays(data);
 				data.Clear();
 
 				splitted = line[2].Split(tab);
 				data.Add(splitted);
-				cellRange = GetHeaderRange(splitted, "A", 3);
+				cellRange = GetRowRange(splitted, "A", 3);
 				worksheet.Cells[cellRange].LoadFromArrays(data);
 
 				// A failure in any conversion stops the rest of this block but still lets the
@@ -137,11 +137,9 @@ namespace Create_Excel_File
 		/// way.
 		/// </summary>
 		void SaveExcelFile() {
-			string excelFile = xlsxFile;
 			try {
-				Console.WriteLine(excelFile);
-				FileInfo exFile = new FileInfo(excelFile);
-				excel.SaveAs(exFile);
+				Console.WriteLine(xlsxFile);
+				excel.SaveAs(new FileInfo(xlsxFile));
 			} catch (Exception ex) {
 				Console.WriteLine("SaveExcelFile(): " + ex.Message);
 			}
@@ -149,15 +147,13 @@ namespace Create_Excel_File
 
 		/// <summary>
 		/// Builds an "A&lt;row&gt;:&lt;lastcol&gt;&lt;row&gt;" range wide enough for one split
-		/// line; despite the names, RowName is the column letter and ColNr the row number.
+		/// line.
 		/// </summary>
-		string GetHeaderRange(string[] data, string RowName, int ColNr) {
-			string s1 = ColNr.ToString();
-			string cr1 = RowName + s1 + ":";
+		string GetRowRange(string[] data, string ColumnName, int RowNr) {
+			string row = RowNr.ToString();
 			// Maps the cell count to a column letter via its code point: 6 cells give 6 + 64 = 70
 			// = 'F', so "A3:F3". Past 26 cells the result is no longer a column letter.
-			string cellRange = cr1 + Char.ConvertFromUtf32(data.Length + 64) + s1;
-			return cellRange;
+			return ColumnName + row + ":" + Char.ConvertFromUtf32(data.Length + 64) + row;
 		}
 
 		void StartTotal() {
@@ -173,37 +169,37 @@ namespace Create_Excel_File
 
 
 				data.Add(splitted);
-				string cellRange = GetHeaderRange(splitted, "A", 1);
+				string cellRange = GetRowRange(splitted, "A", 1);
 				worksheet.Cells[cellRange].LoadFromArrays(data);
 				data.Clear();
 
 				splitted = line[1].Split(tab);
 				data.Add(splitted);
-				cellRange = GetHeaderRange(splitted, "A", 2);
+				cellRange = GetRowRange(splitted, "A", 2);
 				worksheet.Cells[cellRange].LoadFromArrays(data);
 				data.Clear();
 
 				splitted = line[2].Split(tab);
 				data.Add(splitted);
-				cellRange = GetHeaderRange(splitted, "A", 3);
+				cellRange = GetRowRange(splitted, "A", 3);
 				worksheet.Cells[cellRange].LoadFromArrays(data);
 				data.Clear();
 
 				splitted = line[4].Split(tab);
 				data.Add(splitted);
-				cellRange = GetHeaderRange(splitted, "A", 5);
+				cellRange = GetRowRange(splitted, "A", 5);
 				worksheet.Cells[cellRange].LoadFromArrays(data);
 
 				// The first four lines and the last two are not looped as item rows; e.g. 10 lines
 				// give 4 loop passes over lines 4..7, written to rows 5..8.
-				int loop = (line.Length - 6);
+				int loop = line.Length - 6;
 				for (int i = 0; i < loop; i++) {
 					data.Clear();
 					// The first pass rewrites line 4 into row 5, which was already loaded just
 					// above, so that row also gets number conversion.
 					splitted = line[4 + i].Split(tab);
 					data.Add(splitted);
-					cellRange = GetHeaderRange(splitted, "A", 5 + i);
+					cellRange = GetRowRange(splitted, "A", 5 + i);
 					worksheet.Cells[cellRange].LoadFromArrays(data);
 					worksheet.Cells["B" + (5 + i)].Style.HorizontalAlignment = ExcelHorizontalAlignment.Right;
 					worksheet.Cells["D" + (5 + i)].Style.HorizontalAlignment = ExcelHorizontalAlignment.Center;
@@ -240,12 +236,12 @@ namespace Create_Excel_File
 				// + loop and 6 + loop follow straight after the item rows.
 				splitted = line[4 + loop].Split(tab);
 				data.Add(splitted);
-				cellRange = GetHeaderRange(splitted, "A", 5 + loop);
+				cellRange = GetRowRange(splitted, "A", 5 + loop);
 				worksheet.Cells[cellRange].LoadFromArrays(data);
 				data.Clear();
 				splitted = line[5 + loop].Split(tab);
 				data.Add(splitted);
-				cellRange = GetHeaderRange(splitted, "A", 6 + loop);
+				cellRange = GetRowRange(splitted, "A", 6 + loop);
 				worksheet.Cells[cellRange].LoadFromArrays(data);
 				// Only column B of the final line is turned into a number, using the decimal
 				// places the text carried.
