@@ -365,7 +365,7 @@ Partial Module ELRELIO_BAT_COMMON
                 End If
             Next
         Catch ex As Exception
-            S_t_o_pMessageBox(sProcName + "Err 2:" + ex.Message, Nothing)
+            StopMessageBox(sProcName + "Err 2:" + ex.Message, Nothing)
         End Try
         Return Result
     End Function 'IsRS485addressesValid

@@ -270,7 +270,7 @@ Public Class ELRELIO_BAT_RS485ADDR
             Next k
 
         Catch ex As Exception
-            S_t_o_pMessageBox(MBo_txt + "Err 1:" + ex.Message, Nothing)
+            StopMessageBox(MBo_txt + "Err 1:" + ex.Message, Nothing)
         End Try
 
     End Sub

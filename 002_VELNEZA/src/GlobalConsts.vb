@@ -1500,7 +1500,7 @@ Module GlobalConsts
     ''' <summary>
     ''' OK continues past the condition; Cancel ends the process through End.
     ''' </summary>
-    Public Sub S_t_o_pMessageBox(ByVal place As String, Optional ByVal ex As Exception = Nothing)
+    Public Sub StopMessageBox(ByVal place As String, Optional ByVal ex As Exception = Nothing)
         Dim s As String = ""
         Dim exMessage As String = ""
         If Not ex Is Nothing Then

@@ -93,11 +93,11 @@ Module Voltage
                 fVoltA2D_factor(i) = (CDbl(sfMvVHi(i)) - CDbl(sfMvVLo(i))) / (CDbl(siA2DHi(i)) - CDbl(siA2DLo(i)))
             Else
                 ' Equal raw endpoints leave the channel's factor unchanged.
-                GlobalConsts.S_t_o_pMessageBox(sFx & "Err 1", Nothing)
+                GlobalConsts.StopMessageBox(sFx & "Err 1", Nothing)
             End If
 
         Catch ex As Exception
-            GlobalConsts.S_t_o_pMessageBox(sFx & "Err 2:" & ex.Message, Nothing)
+            GlobalConsts.StopMessageBox(sFx & "Err 2:" & ex.Message, Nothing)
         End Try
     End Sub
     Public Function GetVoltage(ByVal index As Integer, ByVal CurrA2D As Integer) As Single

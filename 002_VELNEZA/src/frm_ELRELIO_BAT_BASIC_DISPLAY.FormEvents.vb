@@ -16,7 +16,7 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
 
 #Region "Form events"
 
-    Private Sub frm_ELRELIO_WIM_CALIB_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frm_ELRELIO_BAT_BASIC_DISPLAY_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         zast.Show()
         CurrST_DL_Par = ST_DL_Par.StartRun
         LbLOkCounter.Text = "11"
@@ -26,7 +26,7 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
         BtnSelectAnotherPort.Text = "Select Port"
     End Sub
 
-    Private Sub frm_ELRELIO_WIM_CALIB_Activated(sender As Object, e As EventArgs) Handles Me.Activated
+    Private Sub frm_ELRELIO_BAT_BASIC_DISPLAY_Activated(sender As Object, e As EventArgs) Handles Me.Activated
         Dim j, i As Integer
         Dim RS485_Wgt As Single
         Dim bytDecimal As Byte
@@ -184,7 +184,7 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
     End Function
     '*****************************************************************************
 
-    Private Sub frm_ELRELIO_WIM_CALIB_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
+    Private Sub frm_ELRELIO_BAT_BASIC_DISPLAY_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
         ' Closing is cancelled unless the user confirms.
         If Not WarningBeforeExit() Then
             e.Cancel = True
@@ -855,7 +855,7 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
             ' Errors.CommunicationProblems.
             If excp.Message.IndexOf("Read Error: Timeout error") >= 0 Then
                 ' if no answer from the board , just wait!!!!
-                S_t_o_pMessageBox(procName & "Err 1:" & excp.Message, Nothing)
+                StopMessageBox(procName & "Err 1:" & excp.Message, Nothing)
             Else
                 Errors.CommunicationProblems(excp, m_ELRELIOPort)
             End If

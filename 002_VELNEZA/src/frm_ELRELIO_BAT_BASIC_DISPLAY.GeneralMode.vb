@@ -104,7 +104,7 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
                 Call Do_TareStatus(iBoard)
                 lblErrMessage_StartLeft = lblErrMessage.Left
             Catch ex As Exception
-                S_t_o_pMessageBox(sMethodeName & "Err 1:" & ex.Message, Nothing)
+                StopMessageBox(sMethodeName & "Err 1:" & ex.Message, Nothing)
             End Try
             ' Skipped for ignored boards (Continue For), so the count shown reflects only boards
             ' that passed the serial check.
@@ -572,7 +572,7 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
             End If
 
         Catch ex As Exception
-            S_t_o_pMessageBox(sMethodeName & "Err 1:" & ex.Message, Nothing)
+            StopMessageBox(sMethodeName & "Err 1:" & ex.Message, Nothing)
         End Try
     End Sub
     Public Sub Read_and_Show_OneLC_Weight2()

@@ -73,7 +73,7 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
             End If
 
         Catch ex As Exception
-            GlobalConsts.S_t_o_pMessageBox(SubName + "Err 2:" + ex.Message, Nothing)
+            GlobalConsts.StopMessageBox(SubName + "Err 2:" + ex.Message, Nothing)
         End Try
 
 
@@ -216,7 +216,7 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
             Next
 
         Catch ex As Exception
-            GlobalConsts.S_t_o_pMessageBox(SubName + "Err 2:" + ex.Message, Nothing)
+            GlobalConsts.StopMessageBox(SubName + "Err 2:" + ex.Message, Nothing)
         End Try
 
         ' Index 0 of Resolution_Format_Arr is used for the total. Per-board values use indexes
@@ -402,11 +402,11 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
                     ' For example, "Limit: 250" gives " 250", which becomes 250.
                     iLoopCounterSaveTestLimit = mytxt.Substring(mytxt.IndexOf(": ") + 1)
                 Else
-                    S_t_o_pMessageBox(subName + "Err 2:", Nothing)
+                    StopMessageBox(subName + "Err 2:", Nothing)
                 End If
             Catch ex As Exception
                 ' A missing line or a value that is not a number is told like a missing ": ".
-                S_t_o_pMessageBox(subName + "Err 2:", ex)
+                StopMessageBox(subName + "Err 2:", ex)
             End Try
 
             FileClose(iFile)
@@ -586,7 +586,7 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
             Next
 
         Catch ex As Exception
-            S_t_o_pMessageBox(SubName + "Err 2:" + ex.Message, Nothing)
+            StopMessageBox(SubName + "Err 2:" + ex.Message, Nothing)
         End Try
 
         ' Zero marks "not started", so the first Do_ShowDateTimeRefreshed call starts the timer.
@@ -874,7 +874,7 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
             End If
 
         Catch ex As Exception
-            S_t_o_pMessageBox(SubName + "Err 2:" + ex.Message, Nothing)
+            StopMessageBox(SubName + "Err 2:" + ex.Message, Nothing)
         End Try
 
         Return sResp

@@ -93,7 +93,7 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
                 End If
             End If
         Catch ex As Exception
-            S_t_o_pMessageBox(sMyName + "Err 2:" & ex.Message, Nothing)
+            StopMessageBox(sMyName + "Err 2:" & ex.Message, Nothing)
         End Try
 
     End Sub
@@ -124,7 +124,7 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
             Next Bx
 
         Catch ex As Exception
-            S_t_o_pMessageBox(sMyName + "Err 2:" & ex.Message, Nothing)
+            StopMessageBox(sMyName + "Err 2:" & ex.Message, Nothing)
         End Try
         Return sT_OneLine
     End Function

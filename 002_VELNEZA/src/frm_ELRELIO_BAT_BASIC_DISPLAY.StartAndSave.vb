@@ -30,7 +30,7 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
                 frm.LbLAutoSize0.Text = gsFirst_WarningMaxStr
             End If
         Catch ex As Exception
-            S_t_o_pMessageBox(sBase & "Err 2:" & ex.Message, Nothing)
+            StopMessageBox(sBase & "Err 2:" & ex.Message, Nothing)
         End Try
     End Sub
     Public Sub Read_ELRELIO_BAT_All_Calib_Parameters2(Start_End_mode As Integer)
@@ -207,7 +207,7 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
         ' More than 64 boards is reported, but creation still goes ahead for every board.
         Dim bCond As Boolean = TotalBoards > 64
         If bCond Then
-            S_t_o_pMessageBox(sBase & "Err 1", Nothing)
+            StopMessageBox(sBase & "Err 1", Nothing)
         End If
 
         ' Ceiling of TotalBoards / 8. For example, 20 boards give 2 + 1 = 3 groups.
@@ -310,7 +310,7 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
                 LbLCurrentGroup.Text = ""
                 ShowHideCurrentGroup(False)
             Catch ex As Exception
-                S_t_o_pMessageBox(sBase & "Err 1:" & ex.Message, Nothing)
+                StopMessageBox(sBase & "Err 1:" & ex.Message, Nothing)
             End Try
 
         Next
