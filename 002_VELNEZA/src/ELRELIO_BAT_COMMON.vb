@@ -119,7 +119,7 @@ Partial Module ELRELIO_BAT_COMMON
     ''' returned unchanged.
     ''' </summary>
     Public Function GetFormatedValue(ByVal size As Integer, ByVal value As String) As String
-        Dim Result, sTMP, sStringOfSpaces As String, tmpLen As Integer
+        Dim Result, sStringOfSpaces As String, tmpLen As Integer
         Result = value
         sStringOfSpaces = ""
 
@@ -224,7 +224,7 @@ Partial Module ELRELIO_BAT_COMMON
     ''' </summary>
     Public Function Get_Int32_From_3_Chars(ByVal s3_Chars As String) As Int32
         Dim intChr, i As Byte
-        Dim iBytes As Byte, sLEN As Integer
+        Dim sLEN As Integer
         Dim Result As Int32
 
         sLEN = s3_Chars.Length

@@ -824,7 +824,6 @@ Module GlobalConsts
     ''' "07". The hour is not padded, so 9:05:03 and 14:05:03 differ in length.
     ''' </summary>
     Public Function Get_Time_string() As String
-        Dim dt As DateTime
         Dim Hour As String
         Dim Minut As String
         Dim Secont As String

@@ -7,7 +7,6 @@ Imports System.ComponentModel
 Imports System.Runtime.InteropServices
 Imports System.IO
 Imports System.IO.Ports
-Imports SDI
 #Region " Information "
 ' Use to monitor for four load cell meters
 #End Region
@@ -27,9 +26,7 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
     End Sub
 
     Private Sub frm_ELRELIO_BAT_BASIC_DISPLAY_Activated(sender As Object, e As EventArgs) Handles Me.Activated
-        Dim j, i As Integer
-        Dim RS485_Wgt As Single
-        Dim bytDecimal As Byte
+        Dim i As Integer
         i = iBaudRateCur
 
         ' Activated fires every time the form regains focus; this flag makes the whole start-up
@@ -203,15 +200,11 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
     Private Sub do_A2D_WGT()
 
         Dim k As Integer = 0
-        Dim pos As Integer
-        Dim ErrorCode As Integer
         Dim Flag_Card_is_Bad As Integer = 0
         Dim sldWgt As Single = 0
         Dim alty As Integer = 0
-        Dim Wgt As Single
         Dim sErr_Message As String
         Dim err_Mess As String
-        Dim BoardIdx As Integer
 
         Try
 
@@ -362,9 +355,6 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
 
     Private Sub GetFinalResolution(ByVal bytResolutionIndex As Byte, ByRef strFinalResolution As String)
 
-        Dim ResolBase As String
-        Const bytRes0As1 As Integer = &H80
-        Const bytRes0As1_1 As Integer = &H86
         Dim FinalResolution As String
 
         'No change... ...Resolution from calibration.....
@@ -467,25 +457,16 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
     'Becuase PC Registry Long type ha up to 10 digits, but PIC Registry has only signed 24 bits-->8 388 608 - Only 7 digits
     ' FINAL version
     Private Sub GetFinalStrain(sngStrain As Single, StartDecimal As Byte, FinalDecimal As Byte, strFinalResolution As String, lastDigits As String, NewFormat As String, ByRef strFinalStrain As String)
-        Dim lngC1 As Single
-        Dim lngC0 As Single
-        Dim lngC1_1 As Single
         Dim strDif As String
         Dim bytDif As Byte
-        Dim bytFirstBit As Byte
         Dim sngDif As Single
         Dim lngStrainShort As Single
         Dim lngStrainLong As Single
         Dim strDif2 As String
         Dim lngRes As Long
-        Dim lngRes2 As Long
-        Dim lngRes3 As Long
 
         Dim sngDif2 As Single
         Dim tmpFinalDecimal As Byte = FinalDecimal  ' temporary var.....
-        Dim uSrry As Integer
-        Dim uSrry1 As Integer
-        Dim uSrry2 As Integer
 
         Dim decimals As Byte
 

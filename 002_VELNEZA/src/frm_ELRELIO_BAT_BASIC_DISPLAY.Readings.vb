@@ -1,15 +1,6 @@
 Imports System.IO
-Imports NineRaysWin
-Imports NineRays.Data
-Imports SDMan
 Imports VELNEZA.GlobalConsts
-Imports VELNEZA.frm_ELRELIO_BAT_BASIC_DISPLAY.Disp_LCs_Pars
-Imports VELNEZA.frm_ELRELIO_BAT_BASIC_DISPLAY.Display_Temperature_For_PrecalibratedLC_Pars
-Imports VELNEZA.frm_ELRELIO_BAT_BASIC_DISPLAY.NewTareStatus
-Imports VELNEZA.frm_ELRELIO_BAT_BASIC_DISPLAY.ST_Do_One
 Imports System.ComponentModel.ByteConverter
-Imports SimulatingBoards
-Imports NineRays.Communications
 
 Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
     Inherits Form
@@ -476,8 +467,6 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
     Public Sub ShowSelectedGroup(ByVal iGroup As Integer)
         Dim i As Integer
 
-        Dim Lower As Integer
-        Dim Upper As Integer
         Dim VisIndex As Integer
 
         For i = 1 To TotalBoards
@@ -636,16 +625,13 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
 
         Dim SaveFile1 As New SaveFileDialog()
         Dim i As Integer
-        Dim i2 As Integer
 
-        Dim FileName As String
         Dim FolderName As String = ""
         Dim F_filter As String = ""
 
         Dim iFile1 As Integer
         Dim FileName1 As String
 
-        Dim txt As String
 
         Try
 

@@ -4,7 +4,6 @@ Imports System.IO
 Imports System.Runtime.CompilerServices
 Imports System.Runtime.InteropServices
 Imports NineRays.Win.Widgets
-Imports SDMan
 
 Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
     Inherits Form
