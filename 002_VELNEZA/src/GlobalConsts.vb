@@ -1458,8 +1458,7 @@ Module GlobalConsts
 
         End While
 
-        Dim calibName As String = Get_Clib_Name_From_Int32_Array()
-        Return calibName
+        Return Get_Clib_Name_From_Int32_Array()
 
     End Function
 
@@ -1534,7 +1533,7 @@ Module GlobalConsts
         Dim ndt As DateTime = DateTime.Now
         Dim YY As Integer
         Dim MO, DD, HH, MI, SS As String
-        YY = CInt(ndt.Year)
+        YY = ndt.Year
         MO = ndt.Month.ToString("00")
         DD = ndt.Day.ToString("00")
         HH = ndt.Hour.ToString("00")

@@ -102,8 +102,7 @@ Module Voltage
     End Sub
     Public Function GetVoltage(ByVal index As Integer, ByVal CurrA2D As Integer) As Single
         ' An index outside 0 to 64 throws here.
-        Dim fVol As Single = CSng(3.3 * CurrA2D * fVoltA2D_factor(index))
-        Return fVol
+        Return CSng(3.3 * CurrA2D * fVoltA2D_factor(index))
     End Function
 
 End Module

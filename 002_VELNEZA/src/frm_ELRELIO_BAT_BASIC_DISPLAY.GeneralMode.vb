@@ -40,7 +40,7 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
                 ' Substring(0, 2) throws on a reply shorter than two characters. That lands in the
                 ' Catch below, and the board stays without status, name or delay.
                 If txtSN_Arr(iBoard).Text.Substring(0, 2) <> "__" Then
-                    txtStatus_Arr(iBoard).Text = CStr(0)
+                    txtStatus_Arr(iBoard).Text = "0"
                     txtStatus_Arr(iBoard).ForeColor = Color.Green
                 Else
                     Ignore_Arr(iBoard) = True
@@ -111,10 +111,10 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
             Call ShowTotalLoadCellsInitialized(0, TotalLCInitialized)
         Next iBoard
 
-        Voltage.sfMvVLo(0) = CStr(0)
-        Voltage.sfMvVHi(0) = CStr(0)
-        Voltage.siA2DLo(0) = CStr(0)
-        Voltage.siA2DHi(0) = CStr(0)
+        Voltage.sfMvVLo(0) = "0"
+        Voltage.sfMvVHi(0) = "0"
+        Voltage.siA2DLo(0) = "0"
+        Voltage.siA2DHi(0) = "0"
         '=========================================
         If AreAllBordsTheSameUnits() Then Unit_Arr(0) = Unit_Arr(1)
         If AreAllBordsTheSameVersions() Then Versions_Arr(0) = Versions_Arr(1)
@@ -235,7 +235,7 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
                 End If
                 ' Rows are paged in groups of 8: after every 8th board and after the last one. For
                 ' example, 20 boards page at 8, 16 and 20.
-                If CInt(CurrBoardIndex Mod 8) = 0 Then
+                If CurrBoardIndex Mod GroupSizeMax = 0 Then
                     Call ShowNextGroup()
                 Else
                     If CurrBoardIndex = TotalBoards Then
@@ -383,7 +383,7 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
                 ' Only the first total view starts from the starting total weight. Later openings
                 ' show 0 until the next reading.
                 If iFlag_ShowTotalWeight > 0 Then
-                    Frm_SingleELRELIO_BAT.DLED_Weight.Text = GetFormatedValue(8, CStr(0))
+                    Frm_SingleELRELIO_BAT.DLED_Weight.Text = GetFormatedValue(8, "0")
                 Else
                     Frm_SingleELRELIO_BAT.DLED_Weight.Text = GetFormatedValue(8, GetStartingTotalWeight())
                 End If

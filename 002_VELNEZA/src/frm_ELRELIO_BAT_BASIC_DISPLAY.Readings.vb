@@ -475,7 +475,7 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
             ' (i-1) Mod 8. For group 2, board 9 gives 1+8+0 = 9 and is shown, while board 1 also
             ' gives 9 and is hidden. So boards 9 to 16 show. GrBoardParams_Int mirrors this as 1
             ' for visible and -1 for hidden.
-            VisIndex = 1 + 8 * (iGroup - 1) + (i - 1) Mod 8
+            VisIndex = 1 + GroupSizeMax * (iGroup - 1) + (i - 1) Mod GroupSizeMax
 
             If (i = VisIndex) Then
                 GrBoardParams_Arr(i).Visible = True
@@ -502,7 +502,7 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
 
         ' With 8 or fewer boards, the label and button follow FT. With more than 8, the button is
         ' disabled and the label is left unchanged.
-        If (TotalBoards <= 8) Then
+        If (TotalBoards <= GroupSizeMax) Then
             LbLCurrentGroup.Visible = FT
             btnShowNextGroup.Visible = FT
         Else

@@ -210,8 +210,8 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
         End If
 
         ' Ceiling of TotalBoards / 8. For example, 20 boards give 2 + 1 = 3 groups.
-        GroupSize = CInt(Math.Floor(TotalBoards / 8))
-        If TotalBoards Mod 8 > 0 Then
+        GroupSize = CInt(Math.Floor(TotalBoards / GroupSizeMax))
+        If TotalBoards Mod GroupSizeMax > 0 Then
             GroupSize += 1
         End If
         GroupCounter = 1
@@ -298,8 +298,8 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
                 Dim ii As Integer = 0
                 ' Boards past 8 reuse the rows of boards 1 to 8, so board 11 takes the Top of
                 ' board 3. Boards 9 to 16 are white and boards 17 and up are gray.
-                If i > 8 Then
-                    ii = 1 + (i - 1) Mod 8
+                If i > GroupSizeMax Then
+                    ii = 1 + (i - 1) Mod GroupSizeMax
                     GrBoardParams_Arr(i).Top = GrBoardParams_Arr(ii).Top
                     GrBoardParams_Arr(i).BackColor = Color.White
                     If i > 16 Then
