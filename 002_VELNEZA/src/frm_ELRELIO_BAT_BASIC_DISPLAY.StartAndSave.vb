@@ -392,7 +392,7 @@ Partial Public Class frm_ELRELIO_BAT_BASIC_DISPLAY
     End Sub
     Public Sub Do_saveData(TabOrNone As String, Weight_line As String, Optional TemP_line As String = "")
         Dim writer1 As StreamWriter = Nothing
-        Dim lastSaved() As String = {LastSaveDateTime, g_saveFilePath}
+        Dim previousSaveDateTime As String = LastSaveDateTime, previousSaveFilePath As String = g_saveFilePath
         Try
             Dim iClicked_loadCell As Integer = selectedBoard
             Dim sSel As String = ApplDir & "\" & saveFolderName
@@ -542,8 +542,8 @@ M01:
                 writer1.Close()
             End If
             ' A failed save is told, and the time and files of the last save stay on show.
-            LastSaveDateTime = lastSaved(0)
-            g_saveFilePath = lastSaved(1)
+            LastSaveDateTime = previousSaveDateTime
+            g_saveFilePath = previousSaveFilePath
             MessageBox.Show("Can't save " & SelectedDataLoggerFileName & ":" & vbCrLf & ex.Message, CommonMessages.cAttention, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
